@@ -2097,7 +2097,7 @@ NewDate:
         Loop
         tempkey = tempkey & key
 
-        Timeoffset2 = Day(Now)
+        Timeoffset2 = DateAndTime.Day(Now)
         BadDate = CLng(37 * Int(Rnd() * 6 + 1) + Timeoffset2)
 
         keysum = keysum + BadDate
@@ -2169,7 +2169,7 @@ TryAgain:
 
         ' And binds tighter than Or: a key for today's month and day always passes, and one
         ' for yesterday's only before 23:00. A failed date starts over from NewDate.
-        If Timeoffset1 = Month(Now) And Timeoffset2 = Day(Now) Or Timeoffset1 = Month(Now.AddDays(-1)) And Timeoffset2 = Day(Now.AddDays(-1)) And Hour(Now) < 23 Then
+        If Timeoffset1 = Month(Now) And Timeoffset2 = DateAndTime.Day(Now) Or Timeoffset1 = Month(Now.AddDays(-1)) And Timeoffset2 = DateAndTime.Day(Now.AddDays(-1)) And Hour(Now) < 23 Then
             WriteLicense(MidNight)
             PartLimit = 20
         Else
