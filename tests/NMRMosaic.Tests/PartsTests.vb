@@ -1,0 +1,225 @@
+''' <summary>
+''' The Add forms, the right-click editor and the canvas's own mouse handlers working on the
+''' parts they make, unlicensed (three parts).
+''' </summary>
+Public Class PartsTests
+
+    ''' <summary>Starts a fresh unlicensed canvas, declining the purchase.</summary>
+    Private Shared Sub StartCanvas()
+        Fresh()
+        StartForm1("No")
+    End Sub
+
+    ''' <summary>Shows an Add form as Form1's button does, lets Choose set it up, and clicks Add.</summary>
+    Private Shared Sub Add(ByVal Maker As Form, Optional ByVal Choose As Action = Nothing)
+        Run(Sub()
+                Maker.Show()
+                If Choose IsNot Nothing Then Choose()
+                CType(Maker.Controls("AddPart"), Button).PerformClick()
+            End Sub)
+    End Sub
+
+    Private Shared Sub AssertPart(ByVal Slot As Integer, ByVal Name As String, ByVal Shape As Integer, ByVal Color As Integer, ByVal Value As Integer, ByVal Sides() As Short)
+        Dim Part = MosaicPart(Slot)
+        Assert.Equal(Name, Part.Name)
+        Assert.Equal({Shape, Color, Value, Sides.Length - If(Shape = 3, 1, 0)}, {CInt(Part.Shape), CInt(Part.Color), CInt(Part.Value), CInt(Part.NumSides)})
+        Assert.Equal(Sides, Part.Side.Take(Sides.Length).ToArray())
+        Assert.All(Part.MatchedPart, Sub(Matched) Assert.Equal(999S, Matched))
+        Assert.False(Part.Bonded)
+        Assert.True(Part.Center(1) > 0 And Part.Center(2) > 100)
+    End Sub
+
+    <Fact>
+    Public Sub AddFormsFillTheirSlotsAsTheCanvasReadsThem()
+        StartCanvas()
+        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 1)
+        Add(AddMethylene.DefInstance, Sub()
+                                          AddMethylene.DefInstance.Neighbor1.SelectedIndex = 0
+                                          AddMethylene.DefInstance.Neighbor2.SelectedIndex = 3
+                                      End Sub)
+        Add(AddMethylene.DefInstance, Sub()
+                                          AddMethylene.DefInstance.Alkene.Checked = True
+                                          AddMethylene.DefInstance.Partner.SelectedIndex = 2
+                                      End Sub)
+        AssertPart(0, "Methyl", 1, 1, -1, {4, 1, 1, 1})
+        AssertPart(1, "Methylene", 1, 2, -2, {3, 1, 2, 1})
+        AssertPart(2, "AlkeneH2", 2, 2, -4, {9, 1, 1})
+        Assert.NotEqual(MosaicPart(0).Center(1), MosaicPart(1).Center(1))
+
+        NumParts = -1
+        Add(AddMethine.DefInstance, Sub() AddMethine.DefInstance.Neighbor3.SelectedIndex = 2)
+        Add(AddMethine.DefInstance, Sub()
+                                        AddMethine.DefInstance.Alkene.Checked = True
+                                        AddMethine.DefInstance.Partner.SelectedIndex = 1
+                                        AddMethine.DefInstance.Other.SelectedIndex = 3
+                                    End Sub)
+        Add(AddQuat.DefInstance)
+        AssertPart(0, "Methine", 1, 0, -3, {3, 3, 5, 1})
+        AssertPart(1, "AlkeneH", 2, 0, -5, {5, 1, 2})
+        AssertPart(2, "C4", 1, 3, -7, {8, 8, 8, 8})
+
+        NumParts = -1
+        Add(AddQuat.DefInstance, Sub() AddQuat.DefInstance.Alkene.Checked = True)
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 2)
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 16)
+        AssertPart(0, "Alkene", 2, 3, -6, {9, 2, 2})
+        AssertPart(1, "Ketone", 1, 3, -10, {8, 1, 8, 1})
+        AssertPart(2, "Meta", 3, 3, -24, {0, 8, 1, 8, 1, 1, 1})
+
+        NumParts = -1
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 11)
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 13)
+        AssertPart(0, "NH", 4, 3, -19, {8, 1, 8})
+        AssertPart(1, "Amine4", 1, 3, -21, {8, 8, 8, 8})
+    End Sub
+
+    <Fact>
+    Public Sub FourthPartIsRefused()
+        StartCanvas()
+        Add(AddMethyl.DefInstance)
+        Add(AddMethyl.DefInstance)
+        Add(AddMethyl.DefInstance)
+        Seen.Clear()
+        Run(Sub() Answer())
+        Add(AddFunctGrp.DefInstance)
+        Assert.Equal({"Your license is limited to 3 parts.  No more parts can be added."}, Seen)
+        Assert.Equal(2, NumParts)
+        Assert.Equal("Methyl", MosaicPart(2).Name)
+    End Sub
+
+    <Fact>
+    Public Sub MatchingSidesBondIntoOneMolecule()
+        StartCanvas()
+        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 1)
+        Add(AddMethylene.DefInstance, Sub()
+                                          AddMethylene.DefInstance.SingleBonds.Checked = True
+                                          AddMethylene.DefInstance.Neighbor1.SelectedIndex = 0
+                                          AddMethylene.DefInstance.Neighbor2.SelectedIndex = 3
+                                      End Sub)
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 0)
+        ' Copies of the slots: their arrays are the slots' own, their other fields are not.
+        Dim Methyl = MosaicPart(0), Methylene = MosaicPart(1), Alcohol = MosaicPart(2)
+        ' The CH2 dropped right of the CH3 turns its CH3 side to it and snaps 80 pixels away.
+        Drag(Methylene.Center(1), Methylene.Center(2), Methyl.Center(1) + 70, Methyl.Center(2) + 5)
+        Assert.Equal({-4S, -3S}, {Methyl.Side(0), Methylene.Side(0)})
+        Assert.Equal({1S, 0S, 0S, 0S}, {Methyl.MatchedPart(0), Methyl.MatchedSide(0), Methylene.MatchedPart(0), Methylene.MatchedSide(0)})
+        Assert.Equal({Methyl.Center(1) + 80, Methyl.Center(2), 180}, {Methylene.Center(1), Methylene.Center(2), MosaicPart(1).Angle})
+        ' The alcohol meets the CH2's group side, which now points right.
+        Drag(Alcohol.Center(1), Alcohol.Center(2), Methylene.Center(1) + 75, Methylene.Center(2))
+        Assert.Equal({-2S, -8S}, {Methylene.Side(2), Alcohol.Side(0)})
+        Assert.Equal({2S, 0S, 1S, 2S}, {Methylene.MatchedPart(2), Methylene.MatchedSide(2), Alcohol.MatchedPart(0), Alcohol.MatchedSide(0)})
+        Assert.Equal({Methylene.Center(1) + 80, Methylene.Center(2)}, {Alcohol.Center(1), Alcohol.Center(2)})
+        Assert.True(MosaicPart(0).Bonded And MosaicPart(1).Bonded And MosaicPart(2).Bonded)
+        Run(Sub()
+                Form1.DefInstance.GetStructureCode.Visible = True
+                Form1.DefInstance.GetStructureCode.PerformClick()
+                Assert.Equal(".8.2.1", Form1.DefInstance.TextBox1.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MethylBondsToAPhenylRing()
+        StartCanvas()
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 14)
+        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 3)
+        Dim Phenyl = MosaicPart(0), Methyl = MosaicPart(1)
+        Drag(Methyl.Center(1), Methyl.Center(2), Phenyl.Center(1) + 100, Phenyl.Center(2))
+        Assert.Equal({-8S, -2S}, {Phenyl.Side(1), Methyl.Side(0)})
+        Assert.Equal({1S, 0S, 0S, 1S}, {Phenyl.MatchedPart(1), Phenyl.MatchedSide(1), Methyl.MatchedPart(0), Methyl.MatchedSide(0)})
+        Assert.Equal(109.0, Math.Round(Math.Sqrt((Methyl.Center(1) - Phenyl.Center(1)) ^ 2 + (Methyl.Center(2) - Phenyl.Center(2)) ^ 2)))
+    End Sub
+
+    <Fact>
+    Public Sub AlkeneCarbonsBondThroughTheirDoubleBondSides()
+        StartCanvas()
+        Add(AddMethylene.DefInstance, Sub()
+                                          AddMethylene.DefInstance.Alkene.Checked = True
+                                          AddMethylene.DefInstance.Partner.SelectedIndex = 1
+                                      End Sub)
+        Add(AddMethine.DefInstance, Sub()
+                                        AddMethine.DefInstance.Alkene.Checked = True
+                                        AddMethine.DefInstance.Partner.SelectedIndex = 0
+                                        AddMethine.DefInstance.Other.SelectedIndex = 0
+                                    End Sub)
+        Dim AlkeneH2 = MosaicPart(0), AlkeneH = MosaicPart(1)
+        Drag(AlkeneH.Center(1), AlkeneH.Center(2), AlkeneH2.Center(1) + 50, AlkeneH2.Center(2))
+        Assert.Equal({-5S, -4S}, {AlkeneH2.Side(0), AlkeneH.Side(0)})
+        Assert.Equal({1S, 0S}, {AlkeneH2.MatchedPart(0), AlkeneH.MatchedPart(0)})
+    End Sub
+
+    <Fact>
+    Public Sub SidesThatDoNotAgreeStayApart()
+        StartCanvas()
+        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 0)
+        Add(AddMethylene.DefInstance, Sub()
+                                          AddMethylene.DefInstance.SingleBonds.Checked = True
+                                          AddMethylene.DefInstance.Neighbor1.SelectedIndex = 0
+                                          AddMethylene.DefInstance.Neighbor2.SelectedIndex = 0
+                                      End Sub)
+        Dim Methyl = MosaicPart(0), Methylene = MosaicPart(1)
+        Drag(Methylene.Center(1), Methylene.Center(2), Methyl.Center(1) + 70, Methyl.Center(2))
+        Assert.Equal({3S, 3S, 3S}, {Methyl.Side(0), Methylene.Side(0), Methylene.Side(2)})
+        Assert.Equal({999S, 999S}, {Methyl.MatchedPart(0), Methylene.MatchedPart(0)})
+        Assert.Equal(Methyl.Center(1) + 70, Methylene.Center(1))
+    End Sub
+
+    <Fact>
+    Public Sub BondedPartsMoveTogetherUntilARightDragFreesOne()
+        StartCanvas()
+        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 0)
+        Add(AddMethyl.DefInstance)
+        Dim First = MosaicPart(0), Second = MosaicPart(1)
+        Drag(Second.Center(1), Second.Center(2), First.Center(1) + 70, First.Center(2))
+        Assert.Equal(First.Center(1) + 80, Second.Center(1))
+        Drag(First.Center(1), First.Center(2), First.Center(1) + 200, First.Center(2) + 150)
+        Assert.Equal({First.Center(1) + 80, First.Center(2)}, {Second.Center(1), Second.Center(2)})
+        Assert.Equal({-3S, -3S}, {First.Side(0), Second.Side(0)})
+
+        Drag(Second.Center(1), Second.Center(2), Second.Center(1) + 200, Second.Center(2), MouseButtons.Right)
+        Assert.Equal({3S, 3S, 999S, 999S}, {First.Side(0), Second.Side(0), First.MatchedPart(0), Second.MatchedPart(0)})
+        Assert.False(MosaicPart(0).Bonded Or MosaicPart(1).Bonded)
+        Assert.Equal(First.Center(1) + 280, Second.Center(1))
+    End Sub
+
+    <Fact>
+    Public Sub RightClickEditorChangesOnlyFunctionalGroups()
+        StartCanvas()
+        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 0)
+        Add(AddMethyl.DefInstance)
+        Dim Alcohol = MosaicPart(0), Methyl = MosaicPart(1)
+        Dim Spot = {Alcohol.Center(1), Alcohol.Center(2)}
+        Drag(Spot(0), Spot(1), Spot(0), Spot(1), MouseButtons.Right)
+        Run(Sub()
+                Assert.True(EditFunctGrp.DefInstance.Visible)
+                Assert.Equal(0, EditPieceNum)
+                EditFunctGrp.DefInstance.GroupList.SelectedIndex = 6
+                EditFunctGrp.DefInstance.AddPart.PerformClick()
+            End Sub)
+        Assert.Equal({"Chloride", "-14", "8", CStr(Spot(0)), CStr(Spot(1))}, {MosaicPart(0).Name, CStr(MosaicPart(0).Value), CStr(Alcohol.Side(0)), CStr(Alcohol.Center(1)), CStr(Alcohol.Center(2))})
+        Assert.Equal(-99, EditPieceNum)
+
+        Drag(Methyl.Center(1), Methyl.Center(2), Methyl.Center(1), Methyl.Center(2), MouseButtons.Right)
+        Run(Sub()
+                Answer()
+                EditFunctGrp.DefInstance.GroupList.SelectedIndex = 6
+                EditFunctGrp.DefInstance.AddPart.PerformClick()
+            End Sub)
+        Assert.Equal({"Only functional groups can be changed."}, Seen.Skip(1))
+        Assert.Equal({"Methyl", "-1"}, {MosaicPart(1).Name, CStr(MosaicPart(1).Value)})
+    End Sub
+
+    <Fact>
+    Public Sub ViewStructureDrawsTheParts()
+        StartCanvas()
+        Add(AddMethyl.DefInstance)
+        Add(AddMethyl.DefInstance)
+        Add(AddMethyl.DefInstance)
+        Run(Sub()
+                Form1.DefInstance.View_Structure.PerformClick()
+                ViewStructure.DefInstance.Refresh()
+                Assert.True(ViewStructure.DefInstance.Visible And ViewStructureActive)
+                ' Half the spread of the centers plus 150: (440 - 100) / 2 + 150 by 0 / 2 + 150.
+                Assert.Equal({320, 150}, {ViewStructure.DefInstance.Width, ViewStructure.DefInstance.Height})
+            End Sub)
+    End Sub
+End Class
