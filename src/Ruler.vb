@@ -43,7 +43,7 @@ Public Class Ruler
             TickY = ClientSize.Height - 1 - 5 * Count
             If Count Mod 10 = 0 Then
                 TickLength = 30
-                e.Graphics.DrawString(CStr(Count \ 10), label1, Brushes.Black, 34, TickY - 6)
+                e.Graphics.DrawString(CStr(Count \ 10), label1, Brushes.Black, 34, Math.Min(TickY - 6, ClientSize.Height - 14))
             ElseIf Count Mod 5 = 0 Then
                 TickLength = 20
             Else

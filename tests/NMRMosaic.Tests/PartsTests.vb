@@ -10,15 +10,6 @@ Public Class PartsTests
         StartForm1("No")
     End Sub
 
-    ''' <summary>Shows an Add form as Form1's button does, lets Choose set it up, and clicks Add.</summary>
-    Private Shared Sub Add(ByVal Maker As Form, Optional ByVal Choose As Action = Nothing)
-        Run(Sub()
-                Maker.Show()
-                If Choose IsNot Nothing Then Choose()
-                CType(Maker.Controls("AddPart"), Button).PerformClick()
-            End Sub)
-    End Sub
-
     Private Shared Sub AssertPart(ByVal Slot As Integer, ByVal Name As String, ByVal Shape As Integer, ByVal Color As Integer, ByVal Value As Integer, ByVal Sides() As Short)
         Dim Part = MosaicPart(Slot)
         Assert.Equal(Name, Part.Name)
@@ -90,25 +81,17 @@ Public Class PartsTests
     <Fact>
     Public Sub MatchingSidesBondIntoOneMolecule()
         StartCanvas()
-        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 1)
-        Add(AddMethylene.DefInstance, Sub()
-                                          AddMethylene.DefInstance.SingleBonds.Checked = True
-                                          AddMethylene.DefInstance.Neighbor1.SelectedIndex = 0
-                                          AddMethylene.DefInstance.Neighbor2.SelectedIndex = 3
-                                      End Sub)
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 0)
-        ' Copies of the slots: their arrays are the slots' own, their other fields are not.
+        ' CH3 (asks for CH2), CH2 (asks for CH3 and a group) and an alcohol, each dragged against
+        ' the one before; see Compounds.Ethanol.
+        Ethanol()
         Dim Methyl = MosaicPart(0), Methylene = MosaicPart(1), Alcohol = MosaicPart(2)
-        ' The CH2 dropped right of the CH3 turns its CH3 side to it and snaps 80 pixels away.
-        Drag(Methylene.Center(1), Methylene.Center(2), Methyl.Center(1) + 70, Methyl.Center(2) + 5)
-        Assert.Equal({-4S, -3S}, {Methyl.Side(0), Methylene.Side(0)})
+        ' The CH2 turned its CH3 side to the CH3 and snapped 80 pixels right of it; its group side
+        ' then pointed right, where the alcohol's side 0 met it.
+        Assert.Equal({-4S, -3S, -2S, -8S}, {Methyl.Side(0), Methylene.Side(0), Methylene.Side(2), Alcohol.Side(0)})
         Assert.Equal({1S, 0S, 0S, 0S}, {Methyl.MatchedPart(0), Methyl.MatchedSide(0), Methylene.MatchedPart(0), Methylene.MatchedSide(0)})
-        Assert.Equal({Methyl.Center(1) + 80, Methyl.Center(2), 180}, {Methylene.Center(1), Methylene.Center(2), MosaicPart(1).Angle})
-        ' The alcohol meets the CH2's group side, which now points right.
-        Drag(Alcohol.Center(1), Alcohol.Center(2), Methylene.Center(1) + 75, Methylene.Center(2))
-        Assert.Equal({-2S, -8S}, {Methylene.Side(2), Alcohol.Side(0)})
         Assert.Equal({2S, 0S, 1S, 2S}, {Methylene.MatchedPart(2), Methylene.MatchedSide(2), Alcohol.MatchedPart(0), Alcohol.MatchedSide(0)})
-        Assert.Equal({Methylene.Center(1) + 80, Methylene.Center(2)}, {Alcohol.Center(1), Alcohol.Center(2)})
+        Assert.Equal({Methyl.Center(1) + 80, Methyl.Center(2), 180}, {Methylene.Center(1), Methylene.Center(2), MosaicPart(1).Angle})
+        Assert.Equal({Methyl.Center(1) + 160, Methyl.Center(2), 180}, {Alcohol.Center(1), Alcohol.Center(2), MosaicPart(2).Angle})
         Assert.True(MosaicPart(0).Bonded And MosaicPart(1).Bonded And MosaicPart(2).Bonded)
         Run(Sub()
                 Form1.DefInstance.GetStructureCode.Visible = True
@@ -120,10 +103,8 @@ Public Class PartsTests
     <Fact>
     Public Sub MethylBondsToAPhenylRing()
         StartCanvas()
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 14)
-        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 3)
+        Toluene()
         Dim Phenyl = MosaicPart(0), Methyl = MosaicPart(1)
-        Drag(Methyl.Center(1), Methyl.Center(2), Phenyl.Center(1) + 100, Phenyl.Center(2))
         Assert.Equal({-8S, -2S}, {Phenyl.Side(1), Methyl.Side(0)})
         Assert.Equal({1S, 0S, 0S, 1S}, {Phenyl.MatchedPart(1), Phenyl.MatchedSide(1), Methyl.MatchedPart(0), Methyl.MatchedSide(0)})
         Assert.Equal(109.0, Math.Round(Math.Sqrt((Methyl.Center(1) - Phenyl.Center(1)) ^ 2 + (Methyl.Center(2) - Phenyl.Center(2)) ^ 2)))
@@ -132,19 +113,12 @@ Public Class PartsTests
     <Fact>
     Public Sub AlkeneCarbonsBondThroughTheirDoubleBondSides()
         StartCanvas()
-        Add(AddMethylene.DefInstance, Sub()
-                                          AddMethylene.DefInstance.Alkene.Checked = True
-                                          AddMethylene.DefInstance.Partner.SelectedIndex = 1
-                                      End Sub)
-        Add(AddMethine.DefInstance, Sub()
-                                        AddMethine.DefInstance.Alkene.Checked = True
-                                        AddMethine.DefInstance.Partner.SelectedIndex = 0
-                                        AddMethine.DefInstance.Other.SelectedIndex = 0
-                                    End Sub)
-        Dim AlkeneH2 = MosaicPart(0), AlkeneH = MosaicPart(1)
-        Drag(AlkeneH.Center(1), AlkeneH.Center(2), AlkeneH2.Center(1) + 50, AlkeneH2.Center(2))
-        Assert.Equal({-5S, -4S}, {AlkeneH2.Side(0), AlkeneH.Side(0)})
-        Assert.Equal({1S, 0S}, {AlkeneH2.MatchedPart(0), AlkeneH.MatchedPart(0)})
+        ' =CH2 (asks for =CH-), =CH- (asks for =CH2 and CH3) and a CH3 (asks for CH).
+        Propene()
+        Dim AlkeneH2 = MosaicPart(0), AlkeneH = MosaicPart(1), Methyl = MosaicPart(2)
+        Assert.Equal({-5S, -4S, -5S}, {AlkeneH2.Side(0), AlkeneH.Side(0), Methyl.Side(0)})
+        Assert.Equal({1S, 0S, 1S}, {AlkeneH2.MatchedPart(0), AlkeneH.MatchedPart(0), Methyl.MatchedPart(0)})
+        Assert.Equal(-3S, AlkeneH.Side(Methyl.MatchedSide(0)))
     End Sub
 
     <Fact>
