@@ -131,6 +131,8 @@ Public Class PartsTests
                                           AddMethylene.DefInstance.Neighbor2.SelectedIndex = 0
                                       End Sub)
         Dim Methyl = MosaicPart(0), Methylene = MosaicPart(1)
+        ' A near miss plays the bad sound.
+        Run(Sub() Form1.DefInstance.PlaySound.Checked = True)
         Drag(Methylene.Center(1), Methylene.Center(2), Methyl.Center(1) + 70, Methyl.Center(2))
         Assert.Equal({3S, 3S, 3S}, {Methyl.Side(0), Methylene.Side(0), Methylene.Side(2)})
         Assert.Equal({999S, 999S}, {Methyl.MatchedPart(0), Methylene.MatchedPart(0)})
@@ -143,6 +145,8 @@ Public Class PartsTests
         Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 0)
         Add(AddMethyl.DefInstance)
         Dim First = MosaicPart(0), Second = MosaicPart(1)
+        ' With one good-*.wav the first bond's sound is the folder itself, which plays nothing.
+        Run(Sub() Form1.DefInstance.PlaySound.Checked = True)
         Drag(Second.Center(1), Second.Center(2), First.Center(1) + 70, First.Center(2))
         Assert.Equal(First.Center(1) + 80, Second.Center(1))
         Drag(First.Center(1), First.Center(2), First.Center(1) + 200, First.Center(2) + 150)
