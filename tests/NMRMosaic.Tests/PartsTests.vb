@@ -23,7 +23,7 @@ Public Class PartsTests
     <Fact>
     Public Sub AddFormsFillTheirSlotsAsTheCanvasReadsThem()
         StartCanvas()
-        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 1)
+        AddMethylWanting(1)
         Add(AddMethylene.DefInstance, Sub()
                                           AddMethylene.DefInstance.Neighbor1.SelectedIndex = 0
                                           AddMethylene.DefInstance.Neighbor2.SelectedIndex = 3
@@ -51,15 +51,15 @@ Public Class PartsTests
 
         NumParts = -1
         Add(AddQuat.DefInstance, Sub() AddQuat.DefInstance.Alkene.Checked = True)
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 2)
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 16)
+        AddGroup("Ketone")
+        AddGroup("Meta")
         AssertPart(0, "Alkene", 2, 3, -6, {9, 2, 2})
         AssertPart(1, "Ketone", 1, 3, -10, {8, 1, 8, 1})
         AssertPart(2, "Meta", 3, 3, -24, {0, 8, 1, 8, 1, 1, 1})
 
         NumParts = -1
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 11)
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 13)
+        AddGroup("NH")
+        AddGroup("Amine4")
         AssertPart(0, "NH", 4, 3, -19, {8, 1, 8})
         AssertPart(1, "Amine4", 1, 3, -21, {8, 8, 8, 8})
     End Sub
@@ -124,7 +124,7 @@ Public Class PartsTests
     <Fact>
     Public Sub SidesThatDoNotAgreeStayApart()
         StartCanvas()
-        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 0)
+        AddMethylWanting(0)
         Add(AddMethylene.DefInstance, Sub()
                                           AddMethylene.DefInstance.SingleBonds.Checked = True
                                           AddMethylene.DefInstance.Neighbor1.SelectedIndex = 0
@@ -142,7 +142,7 @@ Public Class PartsTests
     <Fact>
     Public Sub BondedPartsMoveTogetherUntilARightDragFreesOne()
         StartCanvas()
-        Add(AddMethyl.DefInstance, Sub() AddMethyl.DefInstance.Neighbor1.SelectedIndex = 0)
+        AddMethylWanting(0)
         Add(AddMethyl.DefInstance)
         Dim First = MosaicPart(0), Second = MosaicPart(1)
         ' With one good-*.wav the first bond's sound is the folder itself, which plays nothing.
@@ -162,7 +162,7 @@ Public Class PartsTests
     <Fact>
     Public Sub RightClickEditorChangesOnlyFunctionalGroups()
         StartCanvas()
-        Add(AddFunctGrp.DefInstance, Sub() AddFunctGrp.DefInstance.GroupList.SelectedIndex = 0)
+        AddGroup("Alcohol")
         Add(AddMethyl.DefInstance)
         Dim Alcohol = MosaicPart(0), Methyl = MosaicPart(1)
         Dim Spot = {Alcohol.Center(1), Alcohol.Center(2)}
