@@ -849,11 +849,11 @@ Public Class Problems
         Dim i As Int16
         If tProbNum.Text <> "" And ReDrawProblem = True Then
             i = CurrentProblem
-            CurrentProblem = tProbNum.Text
+            If Not Int16.TryParse(tProbNum.Text, CurrentProblem) Then CurrentProblem = -1
 
-            ' Numbers above the last problem restore the previous one; a valid typed number is
-            ' shown even if solved.
-            If CurrentProblem <= NumberOfProblems Then
+            ' Text that is no number, and numbers below 0 or above the last problem, restore the
+            ' previous one; a valid typed number is shown even if solved.
+            If CurrentProblem >= 0 And CurrentProblem <= NumberOfProblems Then
                 ShowIfSolved = True
                 NextProblem(CurrentProblem)
                 ShowIfSolved = False

@@ -96,8 +96,10 @@ Public Class ProblemsTests
                 Assert.Equal("C3H6", Window.MolForm.Text)
                 Answer()
                 Window.tProbNum.Text = "2"
+                Window.tProbNum.Text = "x"
+                Window.tProbNum.Text = "-1"
             End Sub)
-        Assert.Equal("That problem does not exist.", Seen.Last())
+        Assert.Equal(Enumerable.Repeat("That problem does not exist.", 3), Seen.Skip(Seen.Count - 3))
         Run(Sub()
                 Assert.Equal("C3H6", Problems.DefInstance.MolForm.Text)
                 Problems.DefInstance.NextProb.PerformClick()
