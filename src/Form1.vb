@@ -579,7 +579,7 @@ Here:
                                     End If
                                 End If
                                 Count3 = Count3 + 1
-                            Loop While Count3 < MosaicPart(PartLoop).NumSides And GoodSideMatch = False
+                            Loop While Count3 < MosaicPart(CurrentPart).NumSides And GoodSideMatch = False
                         End If
                         Count1 = Count1 + 1
                     Loop While Count1 <= MosaicPart(PartLoop).NumSides And GoodSideMatch = False
@@ -671,7 +671,7 @@ Here:
                                 Loop While Count3 < MosaicPart(PartLoop).NumSides And GoodSideMatch = False
                             End If
                             Count1 = Count1 + 1
-                        Loop While Count1 <= MosaicPart(PartLoop).NumSides And GoodSideMatch = False
+                        Loop While Count1 <= MosaicPart(CurrentPart).NumSides And GoodSideMatch = False
                     End If
                 End If
             End If

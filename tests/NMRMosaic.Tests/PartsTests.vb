@@ -108,6 +108,18 @@ Public Class PartsTests
         Assert.Equal({-8S, -2S}, {Phenyl.Side(1), Methyl.Side(0)})
         Assert.Equal({1S, 0S, 0S, 1S}, {Phenyl.MatchedPart(1), Phenyl.MatchedSide(1), Methyl.MatchedPart(0), Methyl.MatchedSide(0)})
         Assert.Equal(109.0, Math.Round(Math.Sqrt((Methyl.Center(1) - Phenyl.Center(1)) ^ 2 + (Methyl.Center(2) - Phenyl.Center(2)) ^ 2)))
+
+        ' A para ring holding one methyl on side 1, dropped next to a second methyl, bonds it on
+        ' side 4, which a four-sided neighbour's side count must not cut off.
+        NumParts = -1
+        AddGroup("Para")
+        AddMethylWanting(3)
+        AddMethylWanting(3)
+        DragNextTo(1, 0, 100)
+        DragNextTo(0, 2, 110)
+        Dim Para = MosaicPart(0), Second = MosaicPart(2)
+        Assert.Equal({-8S, -8S, -2S, -2S}, {Para.Side(1), Para.Side(4), MosaicPart(1).Side(0), Second.Side(0)})
+        Assert.Equal({2S, 0S, 0S, 4S}, {Para.MatchedPart(4), Para.MatchedSide(4), Second.MatchedPart(0), Second.MatchedSide(0)})
     End Sub
 
     <Fact>
