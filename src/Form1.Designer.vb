@@ -13,9 +13,10 @@ Partial Public Class Form1
         MyBase.Dispose(disposing)
         'Save parameters and settings
         Dim rkey As RegistryKey
-        rkey = Registry.LocalMachine.OpenSubKey("Software\ONSNPTBJD", True)
         On Error Resume Next
+        rkey = Registry.LocalMachine.OpenSubKey("Software\ONSNPTBJD", True)
         If PlaySound.Checked Then rkey.SetValue("Sound", "True") Else rkey.SetValue("Sound", "False")
+        rkey.Close()
 
     End Sub
 
