@@ -418,8 +418,8 @@ Here:
                                 ' Code 1 sides never take part in a bond.
                                 If tempside2 <> 1 And tempside <> 1 Then
                                     If MosaicPart(CurrentPart).Bonded = True And MosaicPart(PartLoop2).Bonded Then
-                                        tempangle1 = Me.NormalizeAngle(MosaicPart(CurrentPart).Angle + (Side1) * (360 / MosaicPart(CurrentPart).NumSides))
-                                        tempangle3 = Me.NormalizeAngle(MosaicPart(PartLoop2).Angle + (Count) * (360 / MosaicPart(PartLoop2).NumSides))
+                                        tempangle1 = Me.NormalizeAngle(MosaicPart(CurrentPart).Angle - (TempSide1) * (360 / MosaicPart(CurrentPart).NumSides))
+                                        tempangle3 = Me.NormalizeAngle(MosaicPart(PartLoop2).Angle - (Count) * (360 / MosaicPart(PartLoop2).NumSides))
 
                                         ' NormalizeAngle returns 0 up to under 360, so only
                                         ' offsets from 0 to 5 degrees pass. An offset of -1
@@ -2415,7 +2415,7 @@ TryAgain:
                 minpiece = Count
                 sizemin = MosaicPart(Count).Value
 
-            ElseIf MosaicPart(Count).Value = sizemin Then
+            ElseIf MosaicPart(Count).Value = sizemin And MosaicPart(Count).Center(1) > 0 Then
                 ' Equal values are settled by ReturnMaxPiece, which keeps the part with the
                 ' larger branches behind it.
                 minpiece = ReturnMaxPiece(minpiece, -1, Count, -1, 0, True)
