@@ -351,6 +351,8 @@ Here:
         AnyGoodMatch = False
         GotClose = False
         Fine = False
+        ' A release where MouseDown picked up no part bonds nothing and plays no sound.
+        If Dragging = False Then Exit Sub
         Dragging = False
         BetterFit = False
         ' BetterFit enables the third search further down. It is set only when the dropped
