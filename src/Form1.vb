@@ -156,8 +156,8 @@ Here:
         Loop While Count < NumBadSounds
 
         ' MouseUp wraps these indexes to 0 once they reach the file count.
-        BadSoundNumber = 1
-        GoodSoundNumber = 1
+        BadSoundNumber = 0
+        GoodSoundNumber = 0
         StartedProblems = False
 
     End Sub 'New

@@ -157,7 +157,7 @@ Public Class PartsTests
         AddMethylWanting(0)
         Add(AddMethyl.DefInstance)
         Dim First = MosaicPart(0), Second = MosaicPart(1)
-        ' With one good-*.wav the first bond's sound is the folder itself, which plays nothing.
+        ' The bond plays the only good-*.wav.
         Run(Sub() Form1.DefInstance.PlaySound.Checked = True)
         Drag(Second.Center(1), Second.Center(2), First.Center(1) + 70, First.Center(2))
         Assert.Equal(First.Center(1) + 80, Second.Center(1))
