@@ -630,7 +630,7 @@ Public Class Problems
         Temp = (HeightForm - 40) / HeightForm
 
         If Moving Then
-            e.Graphics.DrawRectangle(New Pen(Color.Black), XDown, YDown, X - XDown, Y - YDown)
+            e.Graphics.DrawRectangle(Pens.Black, XDown, YDown, X - XDown, Y - YDown)
         End If
 
         Dim ProbDraw As Rectangle
@@ -662,7 +662,7 @@ Public Class Problems
             ' A selection of 5 pixels or less either way, such as a plain click, draws no zoom.
             If Math.Abs(YUp - YDown) > 5 And Math.Abs(XUp - XDown) > 5 Then
                 e.Graphics.DrawImage(SpecImage, ProbDraw, ProbGrab, U)
-                e.Graphics.DrawRectangle(New Pen(Color.Black), 5, 5, CInt(0.2 * WidthForm), CInt(0.6 * HeightForm))
+                e.Graphics.DrawRectangle(Pens.Black, 5, 5, CInt(0.2 * WidthForm), CInt(0.6 * HeightForm))
             End If
         End If
     End Sub
