@@ -616,7 +616,7 @@ Here:
                                                     GoodSideMatch = True
                                                 End If
                                             ElseIf MosaicPart(PartLoop).Shape = 2 And MosaicPart(CurrentPart).Color = 2 And MosaicPart(PartLoop).Color = 3 Then
-                                                If Side1 = 0 And MosaicPart(PartLoop).Side(0) = 9 Then
+                                                If Count1 = 0 And MosaicPart(PartLoop).Side(0) = 9 Then
                                                     GoodSideMatch = True
                                                 End If
                                             ElseIf MosaicPart(PartLoop).NumSides = 4 Or MosaicPart(PartLoop).NumSides = 6 Then

@@ -301,7 +301,7 @@ Public Class Problems
             If MosaicPart(Piece).Value < FinalPart2 And MosaicPart(Piece).Center(1) > 0 Then
                 FinalPart1 = Piece
                 FinalPart2 = MosaicPart(Piece).Value
-            ElseIf MosaicPart(Piece).Value = FinalPart2 Then
+            ElseIf MosaicPart(Piece).Value = FinalPart2 And MosaicPart(Piece).Center(1) > 0 Then
                 FinalPart1 = ReturnMaxPiece(FinalPart1, -1, Piece, -1, 0, True)
                 FinalPart2 = MosaicPart(FinalPart1).Value
             End If
