@@ -647,8 +647,8 @@ Here:
                                             PartLoop2 = PartLoop
                                             Count = Count3
                                             Side1 = Count1
-                                            tempangle1 = Me.NormalizeAngle(MosaicPart(CurrentPart).Angle + (Side1) * (360 / MosaicPart(CurrentPart).NumSides))
-                                            tempangle2 = Me.NormalizeAngle(MosaicPart(PartLoop).Angle + (Count) * (360 / MosaicPart(PartLoop).NumSides))
+                                            tempangle1 = Me.NormalizeAngle(MosaicPart(CurrentPart).Angle - (Side1) * (360 / MosaicPart(CurrentPart).NumSides))
+                                            tempangle2 = Me.NormalizeAngle(MosaicPart(PartLoop).Angle - (Count) * (360 / MosaicPart(PartLoop).NumSides))
                                             tempangle3 = Me.NormalizeAngle(tempangle1 - tempangle2 - 180)
                                             If tempangle3 > 5 Then
                                                 GoodSideMatch = False
