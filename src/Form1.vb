@@ -1557,7 +1557,6 @@ ExitDo:
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
-            ElseIf MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name = CStr("") Then
             End If
             myMatrix.Dispose()
             ' A rotation of 0 leaves an identity transform, so the labels below are placed in
@@ -1641,7 +1640,6 @@ ExitDo:
                 e.Graphics.DrawString("Phenyl", label1, solidbrushn, TempX - 20, TempY - 8, sFormat)
             ElseIf MosaicPart(Count).Name = CStr("Para") Then
                 e.Graphics.DrawString("Phenyl", label1, solidbrushn, TempX - 20, TempY - 8, sFormat)
-            ElseIf MosaicPart(Count).Name <> CStr("") AndAlso MosaicPart(Count).Name = CStr("") Then
             End If
             myMatrix2.Dispose()
 
