@@ -81,8 +81,8 @@ Public Class Form1
         Try
             ' Dir with a pattern returns the first match, or an empty string when there is
             ' none.
-            FilesString(1) = Dir(CStr(Temp1) & CStr("\good-*.wav"))
-            GoodSounds(1) = CStr("")
+            FilesString(1) = Dir(Temp1 & "\good-*.wav")
+            GoodSounds(1) = ""
         Catch
             NumGoodSounds = 0
 
@@ -98,7 +98,7 @@ Public Class Form1
             Do
                 Count = Count + 1
                 FilesString(Count) = Dir()
-                GoodSounds(Count) = CStr("")
+                GoodSounds(Count) = ""
 
             Loop While Count < 100
         Catch
@@ -123,8 +123,8 @@ Here:
 
 
         Try
-            FilesString(1) = Dir(CStr(Temp1) & CStr("\bad-*.wav"))
-            BadSounds(1) = CStr("")
+            FilesString(1) = Dir(Temp1 & "\bad-*.wav")
+            BadSounds(1) = ""
         Catch
             NumBadSounds = 0
             ' If the bad sounds cannot be listed, New ends here, before the playback indexes
@@ -136,7 +136,7 @@ Here:
             Do
                 Count = Count + 1
                 FilesString(Count) = Dir()
-                BadSounds(Count) = CStr("")
+                BadSounds(Count) = ""
             Loop While Count < 100
 
         Catch
@@ -281,7 +281,7 @@ Here:
             EditFunctGrp.DefInstance.Show()
             Dragging = False
 
-            If YesNoAnswer = CStr("false") Then
+            If YesNoAnswer = "false" Then
                 Me.Invalidate(RcDraw)
             End If
         Else
@@ -316,12 +316,12 @@ Here:
         If AnyGoodMatch And PlaySound.Checked Then
 
             ' Sound files are read from the current directory, the same one scanned in New.
-            c = CurDir() & "\" & CStr(GoodSounds(GoodSoundNumber))
+            c = CurDir() & "\" & GoodSounds(GoodSoundNumber)
             snd.PlaySoundFile(c)
             GoodSoundNumber = GoodSoundNumber + 1
             If GoodSoundNumber >= NumGoodSounds Then GoodSoundNumber = 0
         ElseIf GotClose And PlaySound.Checked Then
-            c = CurDir() & "\" & CStr(BadSounds(BadSoundNumber))
+            c = CurDir() & "\" & BadSounds(BadSoundNumber)
             snd.PlaySoundFile(c)
             BadSoundNumber = BadSoundNumber + 1
             If BadSoundNumber >= NumBadSounds Then BadSoundNumber = 0
@@ -1465,71 +1465,71 @@ ExitDo:
 
             e.Graphics.Transform = myMatrix
             sFormat.FormatFlags = 0
-            If MosaicPart(Count).Name = CStr("Methyl") Then
+            If MosaicPart(Count).Name = "Methyl" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 28), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 24), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 24))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 24))
-            ElseIf MosaicPart(Count).Name = CStr("Methylene") Then
+            ElseIf MosaicPart(Count).Name = "Methylene" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 28), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 28), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 24))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 24))
-            ElseIf MosaicPart(Count).Name = CStr("Methine") Then
+            ElseIf MosaicPart(Count).Name = "Methine" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 28), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 28), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 24))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 28))
-            ElseIf MosaicPart(Count).Name = CStr("C4") Then
+            ElseIf MosaicPart(Count).Name = "C4" Then
 
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 35))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 35))
-            ElseIf MosaicPart(Count).Name = CStr("Alcohol") Then
+            ElseIf MosaicPart(Count).Name = "Alcohol" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-            ElseIf MosaicPart(Count).Name = CStr("Chloride") Then
+            ElseIf MosaicPart(Count).Name = "Chloride" Then
 
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 12), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-            ElseIf MosaicPart(Count).Name = CStr("Bromide") Then
+            ElseIf MosaicPart(Count).Name = "Bromide" Then
 
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 15), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-            ElseIf MosaicPart(Count).Name = CStr("Iodide") Then
+            ElseIf MosaicPart(Count).Name = "Iodide" Then
 
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 6), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-            ElseIf MosaicPart(Count).Name = CStr("Amine4") Then
+            ElseIf MosaicPart(Count).Name = "Amine4" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 35))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 35))
-            ElseIf MosaicPart(Count).Name = CStr("Ketone") Then
+            ElseIf MosaicPart(Count).Name = "Ketone" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 2), CInt(TempY - 8), CInt(TempX + 2), CInt(TempY - 26))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 2), CInt(TempY - 8), CInt(TempX - 2), CInt(TempY - 26))
-            ElseIf MosaicPart(Count).Name = CStr("Ether") Then
+            ElseIf MosaicPart(Count).Name = "Ether" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
-            ElseIf MosaicPart(Count).Name = CStr("Aldehyde") Then
+            ElseIf MosaicPart(Count).Name = "Aldehyde" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 24), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 2), CInt(TempY - 8), CInt(TempX + 2), CInt(TempY - 26))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 2), CInt(TempY - 8), CInt(TempX - 2), CInt(TempY - 26))
-            ElseIf MosaicPart(Count).Name = CStr("Nitrile") Then
+            ElseIf MosaicPart(Count).Name = "Nitrile" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-            ElseIf MosaicPart(Count).Name = CStr("Acid") Then
+            ElseIf MosaicPart(Count).Name = "Acid" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 28), CInt(TempY), CInt(TempX + 35), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX - 3), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 20), CInt(TempY), CInt(TempX - 24), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 16), CInt(TempY - 8), CInt(TempX + 16), CInt(TempY - 26))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 20), CInt(TempY - 8), CInt(TempX + 20), CInt(TempY - 26))
-            ElseIf MosaicPart(Count).Name = CStr("Alkene") Then
+            ElseIf MosaicPart(Count).Name = "Alkene" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY + 2), CInt(TempX + 20), CInt(TempY + 2))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY - 2), CInt(TempX + 20), CInt(TempY - 2))
 
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
-            ElseIf MosaicPart(Count).Name = CStr("AlkeneH") Then
+            ElseIf MosaicPart(Count).Name = "AlkeneH" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY + 2), CInt(TempX + 20), CInt(TempY + 2))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY - 2), CInt(TempX + 20), CInt(TempY - 2))
                 If MosaicPart(Count).Side(1) = 1 Then
@@ -1540,20 +1540,20 @@ ExitDo:
                     e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 9), CInt(TempY - 15))
 
                 End If
-            ElseIf MosaicPart(Count).Name = CStr("AlkeneH2") Then
+            ElseIf MosaicPart(Count).Name = "AlkeneH2" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY + 2), CInt(TempX + 20), CInt(TempY + 2))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY - 2), CInt(TempX + 20), CInt(TempY - 2))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 9), CInt(TempY + 15))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 9), CInt(TempY - 15))
-            ElseIf MosaicPart(Count).Name = CStr("NH") Then
+            ElseIf MosaicPart(Count).Name = "NH" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 9), CInt(TempY + 15))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
-            ElseIf MosaicPart(Count).Name = CStr("N") Then
+            ElseIf MosaicPart(Count).Name = "N" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
-            ElseIf MosaicPart(Count).Name = CStr("NH2") Then
+            ElseIf MosaicPart(Count).Name = "NH2" Then
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
                 e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
@@ -1564,7 +1564,7 @@ ExitDo:
             myMatrix2.RotateAt(0, New PointF(CSng(TempX), CSng(TempY)), MatrixOrder.Append)
             tempsngle = MosaicPart(Count).Angle
             e.Graphics.Transform = myMatrix2
-            If MosaicPart(Count).Name = CStr("Methyl") Then
+            If MosaicPart(Count).Name = "Methyl" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 ' Each H sits 35 pixels from the center, at a fixed offset from the tile
                 ' angle, to line up with the bond lines drawn above.
@@ -1572,55 +1572,55 @@ ExitDo:
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 180)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 180)) - 8), sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 270)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 270)) - 8), sFormat)
 
-            ElseIf MosaicPart(Count).Name = CStr("Methylene") Then
+            ElseIf MosaicPart(Count).Name = "Methylene" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 90)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 90)) - 8), sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 270)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 270)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Methine") Then
+            ElseIf MosaicPart(Count).Name = "Methine" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 90)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 90)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("C4") Then
+            ElseIf MosaicPart(Count).Name = "C4" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Alcohol") Then
+            ElseIf MosaicPart(Count).Name = "Alcohol" Then
                 e.Graphics.DrawString("O", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX - 12 * Math.Cos(0.0174 * (tempsngle)) - 8), CSng(TempY - 20 * Math.Sin(0.0174 * (tempsngle)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Chloride") Then
+            ElseIf MosaicPart(Count).Name = "Chloride" Then
                 e.Graphics.DrawString("Cl", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Bromide") Then
+            ElseIf MosaicPart(Count).Name = "Bromide" Then
                 e.Graphics.DrawString("Br", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Iodide") Then
+            ElseIf MosaicPart(Count).Name = "Iodide" Then
                 e.Graphics.DrawString("I", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Amine4") Then
+            ElseIf MosaicPart(Count).Name = "Amine4" Then
                 e.Graphics.DrawString("N", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("NH") Then
+            ElseIf MosaicPart(Count).Name = "NH" Then
                 e.Graphics.DrawString("N", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 240)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 240)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("N") Then
+            ElseIf MosaicPart(Count).Name = "N" Then
                 e.Graphics.DrawString("N", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("NH2") Then
+            ElseIf MosaicPart(Count).Name = "NH2" Then
                 e.Graphics.DrawString("N", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 120)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 120)) - 8), sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 240)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 240)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Ketone") Then
+            ElseIf MosaicPart(Count).Name = "Ketone" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("O", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 270)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 270)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Ether") Then
+            ElseIf MosaicPart(Count).Name = "Ether" Then
                 e.Graphics.DrawString("O", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Aldehyde") Then
+            ElseIf MosaicPart(Count).Name = "Aldehyde" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("O", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 270)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 270)) - 8), sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX - 27 * Math.Cos(0.0174 * tempsngle) - 8), CSng(TempY - 27 * Math.Sin(0.0174 * tempsngle) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Nitrile") Then
+            ElseIf MosaicPart(Count).Name = "Nitrile" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("N", font3, solidbrushn, CSng(TempX - 12 * Math.Cos(0.0174 * tempsngle) - 8), CSng(TempY - 20 * Math.Sin(0.0174 * tempsngle) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Acid") Then
+            ElseIf MosaicPart(Count).Name = "Acid" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, CSng(TempX + 18 * Math.Cos(0.0174 * tempsngle) - 8), CSng(TempY + 18 * Math.Sin(0.0174 * tempsngle) - 8), sFormat)
                 e.Graphics.DrawString("O", font3, solidbrushn, CSng(TempX + 39 * Math.Cos(0.0174 * (tempsngle + 299)) - 8), CSng(TempY + 39 * Math.Sin(0.0174 * (tempsngle + 299)) - 8), sFormat)
                 e.Graphics.DrawString("O", font3, solidbrushn, CSng(TempX - 13 * Math.Cos(0.0174 * (tempsngle)) - 8), CSng(TempY - 13 * Math.Sin(0.0174 * (tempsngle)) - 8), sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX - 32 * Math.Cos(0.0174 * (tempsngle)) - 8), CSng(TempY - 32 * Math.Sin(0.0174 * (tempsngle)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Alkene") Then
+            ElseIf MosaicPart(Count).Name = "Alkene" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("AlkeneH") Then
+            ElseIf MosaicPart(Count).Name = "AlkeneH" Then
                 If MosaicPart(Count).Side(1) = 1 Then
                     e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                     e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 240)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 240)) - 8), sFormat)
@@ -1628,17 +1628,17 @@ ExitDo:
                     e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                     e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 120)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 120)) - 8), sFormat)
                 End If
-            ElseIf MosaicPart(Count).Name = CStr("AlkeneH2") Then
+            ElseIf MosaicPart(Count).Name = "AlkeneH2" Then
                 e.Graphics.DrawString("C", font3, solidbrushn, TempX2, TempY2, sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 120)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 120)) - 8), sFormat)
                 e.Graphics.DrawString("H", font3, solidbrushn, CSng(TempX + 35 * Math.Cos(0.017453293 * (tempsngle + 240)) - 8), CSng(TempY + 35 * Math.Sin(0.017453293 * (tempsngle + 240)) - 8), sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Phenyl") Then
+            ElseIf MosaicPart(Count).Name = "Phenyl" Then
                 e.Graphics.DrawString("Phenyl", label1, solidbrushn, TempX - 20, TempY - 8, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Ortho") Then
+            ElseIf MosaicPart(Count).Name = "Ortho" Then
                 e.Graphics.DrawString("Phenyl", label1, solidbrushn, TempX - 20, TempY - 8, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Meta") Then
+            ElseIf MosaicPart(Count).Name = "Meta" Then
                 e.Graphics.DrawString("Phenyl", label1, solidbrushn, TempX - 20, TempY - 8, sFormat)
-            ElseIf MosaicPart(Count).Name = CStr("Para") Then
+            ElseIf MosaicPart(Count).Name = "Para" Then
                 e.Graphics.DrawString("Phenyl", label1, solidbrushn, TempX - 20, TempY - 8, sFormat)
             End If
             myMatrix2.Dispose()
@@ -2444,7 +2444,7 @@ TryAgain:
                 Exit For
             End If
 
-            key = key & CStr(".") & StructureString(StartLoc, 0)
+            key = key & "." & StructureString(StartLoc, 0)
         Next
         ' New hides this button, so the code is shown only after something else makes the
         ' button visible.
