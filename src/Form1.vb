@@ -76,7 +76,7 @@ Public Class Form1
         ' Sounds are looked up in the current directory, not the program's folder.
         Temp1 = CurDir()
 
-        Dim FilesString(100) As Object
+        Dim FilesString(100) As String
 
         Try
             ' Dir with a pattern returns the first match, or an empty string when there is
@@ -114,7 +114,7 @@ Public Class Form1
         ' slot 1.
         Do
             PickedNumber = CInt(Int(NumToPick * Rnd() + 1))
-            GoodSounds(Count) = CStr(FilesString(PickedNumber))
+            GoodSounds(Count) = FilesString(PickedNumber)
             FilesString(PickedNumber) = FilesString(NumToPick)
             NumToPick = NumToPick - 1
             Count = Count + 1
@@ -149,7 +149,7 @@ Here:
         ' Same shuffle as for the good sounds.
         Do
             PickedNumber = CInt(Int(NumToPick * Rnd() + 1))
-            BadSounds(Count) = CStr(FilesString(PickedNumber))
+            BadSounds(Count) = FilesString(PickedNumber)
             FilesString(PickedNumber) = FilesString(NumToPick)
             NumToPick = NumToPick - 1
             Count = Count + 1
@@ -923,7 +923,7 @@ ExitDo:
     ''' </summary>
     Public Sub PositionPart(ByVal CPart As Integer, ByVal CurrentSide As Integer, ByVal MatchPart As Integer, ByVal MatchSide As Integer)
 
-        Dim Count, ind As Integer, tempangle As Object
+        Dim Count, ind As Integer, tempangle As Double
 
         Dim PosVectors1(12, 1), PosVectors2(12, 1), PosVectors(12, 1) As Integer, tempsngle As Double
         ' Offsets to a neighbour's center at every 30 degrees, for the three center distances
@@ -974,14 +974,14 @@ ExitDo:
             tempangle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 90 * (MatchSide))
             ' Here the direction is rounded to a multiple of 30 degrees and the center comes
             ' from the table; the triangle branches use the exact angle instead.
-            ind = Me.AngleIndex(CDbl(tempangle))
+            ind = Me.AngleIndex(tempangle)
             ' -180 and +180 give the same result once the angle is normalized.
             MosaicPart(CPart).Angle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 180 + 90 * (CurrentSide) - 90 * (MatchSide))
             MosaicPart(CPart).Center(1) = MosaicPart(MatchPart).Center(1) + PosVectors(ind, 0)
             MosaicPart(CPart).Center(2) = MosaicPart(MatchPart).Center(2) + PosVectors(ind, 1)
         ElseIf MosaicPart(MatchPart).NumSides = 4 And MosaicPart(CPart).NumSides = 6 Then
             tempangle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 90 * (MatchSide))
-            ind = Me.AngleIndex(CDbl(tempangle))
+            ind = Me.AngleIndex(tempangle)
             MosaicPart(CPart).Angle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 180 + 60 * (CurrentSide) - 90 * (MatchSide))
             MosaicPart(CPart).Center(1) = MosaicPart(MatchPart).Center(1) + PosVectors1(ind, 0)
             MosaicPart(CPart).Center(2) = MosaicPart(MatchPart).Center(2) + PosVectors1(ind, 1)
@@ -992,13 +992,13 @@ ExitDo:
             MosaicPart(CPart).Angle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle + 180 + 120 * (CurrentSide) - 60 * (MatchSide))
         ElseIf MosaicPart(MatchPart).NumSides = 6 And MosaicPart(CPart).NumSides = 4 Then
             tempangle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 60 * (MatchSide))
-            ind = Me.AngleIndex(CDbl(tempangle))
+            ind = Me.AngleIndex(tempangle)
             MosaicPart(CPart).Angle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 180 + 90 * (CurrentSide) - 60 * (MatchSide))
             MosaicPart(CPart).Center(1) = MosaicPart(MatchPart).Center(1) + PosVectors1(ind, 0)
             MosaicPart(CPart).Center(2) = MosaicPart(MatchPart).Center(2) + PosVectors1(ind, 1)
         ElseIf MosaicPart(MatchPart).NumSides = 6 And MosaicPart(CPart).NumSides = 6 Then
             tempangle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 60 * (MatchSide))
-            ind = Me.AngleIndex(CDbl(tempangle))
+            ind = Me.AngleIndex(tempangle)
             MosaicPart(CPart).Angle = Me.NormalizeAngle(MosaicPart(MatchPart).Angle - 180 + 60 * (CurrentSide) - 60 * (MatchSide))
             MosaicPart(CPart).Center(1) = MosaicPart(MatchPart).Center(1) + PosVectors2(ind, 0)
             MosaicPart(CPart).Center(2) = MosaicPart(MatchPart).Center(2) + PosVectors2(ind, 1)
@@ -1035,7 +1035,7 @@ ExitDo:
         solidbrushn = New System.Drawing.SolidBrush(Color.Black)
         label2 = New Font("Arial", 8)
         Dim sFormat As New StringFormat()
-        Dim Count, Count2 As Object
+        Dim Count, Count2 As Integer
         Dim ordermatrix As MatrixOrder = New MatrixOrder()
         Dim ordermatrix1 As MatrixOrder = New MatrixOrder()
         Dim ordermatrix2 As MatrixOrder = New MatrixOrder()
@@ -1087,7 +1087,7 @@ ExitDo:
                     End If
                     ' Uses the absolute value, so bonded (negative) sides look the same as
                     ' open ones.
-                    Select Case System.Math.Abs(MosaicPart(Count).Side(CInt(Count2)))
+                    Select Case System.Math.Abs(MosaicPart(Count).Side(Count2))
                         Case 0
                         Case 1
                             solidbrushtemp = solidbrush
@@ -1422,7 +1422,7 @@ ExitDo:
                 e.Graphics.FillPolygon(solidbrushtemp, pPoints)
 
                 For Count2 = 1 To 6
-                    If System.Math.Abs(MosaicPart(Count).Side(CInt(Count2))) = 1 Then
+                    If System.Math.Abs(MosaicPart(Count).Side(Count2)) = 1 Then
 
                         e.Graphics.FillPie(solidbrushtemp, StartX - 80, StartY - 80, 160, 160, -90 + 60 * (Count2 - 1), 60)
                     End If

@@ -49,7 +49,7 @@ Public Class ViewStructure
         Dim ThickBl As System.Drawing.Pen
         Dim NetBrush, BlnetBrush, MidBlnetBrush, MdBl2Brush, MdBl3Brush, OHbrush, Ringbrush As System.Drawing.SolidBrush
         Dim Blackbrush, Greenbrush As System.Drawing.SolidBrush
-        Dim i
+        Dim i As Integer
         Dim maxX, MaxY As Integer
         Dim MatX, MatY As Integer
         Dim FormWidth, FormHeight, TextX, TextY As Integer
