@@ -435,8 +435,8 @@ Here:
                                     End If
                                     If GoodSideMatch = True Then
                                         Side1 = TempSide1
-                                        MosaicPart(PartLoop2).Side(Count) = CShort(-Math.Abs(MosaicPart(PartLoop2).Side(Count)))
-                                        MosaicPart(CurrentPart).Side(Side1) = CShort(-Math.Abs(MosaicPart(CurrentPart).Side(Side1)))
+                                        MosaicPart(PartLoop2).Side(Count) = -Math.Abs(MosaicPart(PartLoop2).Side(Count))
+                                        MosaicPart(CurrentPart).Side(Side1) = -Math.Abs(MosaicPart(CurrentPart).Side(Side1))
                                         MosaicPart(PartLoop2).MatchedPart(Count) = CShort(CurrentPart)
                                         MosaicPart(PartLoop2).MatchedSide(Count) = CShort(Side1)
                                         MosaicPart(CurrentPart).MatchedPart(Side1) = CShort(PartLoop2)
@@ -571,8 +571,8 @@ Here:
                                         PartLoop2 = PartLoop
                                         Count = Count1
                                         Side1 = Count3
-                                        MosaicPart(PartLoop2).Side(Count) = CShort(-Math.Abs(MosaicPart(PartLoop2).Side(Count)))
-                                        MosaicPart(CurrentPart).Side(Side1) = CShort(-Math.Abs(MosaicPart(CurrentPart).Side(Side1)))
+                                        MosaicPart(PartLoop2).Side(Count) = -Math.Abs(MosaicPart(PartLoop2).Side(Count))
+                                        MosaicPart(CurrentPart).Side(Side1) = -Math.Abs(MosaicPart(CurrentPart).Side(Side1))
                                         MosaicPart(PartLoop2).MatchedPart(Count) = CShort(CurrentPart)
                                         MosaicPart(PartLoop2).MatchedSide(Count) = CShort(Side1)
                                         MosaicPart(CurrentPart).MatchedPart(Side1) = CShort(PartLoop2)
@@ -660,8 +660,8 @@ Here:
                                             PartLoop2 = PartLoop
                                             Count = Count3
                                             Side1 = Count1
-                                            MosaicPart(PartLoop2).Side(Count) = CShort(-Math.Abs(MosaicPart(PartLoop2).Side(Count)))
-                                            MosaicPart(CurrentPart).Side(Side1) = CShort(-Math.Abs(MosaicPart(CurrentPart).Side(Side1)))
+                                            MosaicPart(PartLoop2).Side(Count) = -Math.Abs(MosaicPart(PartLoop2).Side(Count))
+                                            MosaicPart(CurrentPart).Side(Side1) = -Math.Abs(MosaicPart(CurrentPart).Side(Side1))
                                             MosaicPart(PartLoop2).MatchedPart(Count) = CShort(CurrentPart)
                                             MosaicPart(PartLoop2).MatchedSide(Count) = CShort(Side1)
                                             MosaicPart(CurrentPart).MatchedPart(Side1) = CShort(PartLoop2)
@@ -1073,7 +1073,7 @@ ExitDo:
             If 3 = MosaicPart(Count).Color Then solidbrushtemp = solidbrushY
             solidbrush = solidbrushtemp
 
-            myMatrix.RotateAt(CSng(MosaicPart(Count).Angle), New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+            myMatrix.RotateAt(MosaicPart(Count).Angle, New PointF(StartX, StartY), MatrixOrder.Append)
 
             ' Set the Transform property to x.
 
@@ -1224,14 +1224,14 @@ ExitDo:
 
 
                     Case 1
-                        myMatrix2.RotateAt(MosaicPart(Count).Angle - 30, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix2.RotateAt(MosaicPart(Count).Angle - 30, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix2
                         e.Graphics.FillPie(solidbrushtemp, StartX - 40, StartY - 43, 78, 40, 180, 180)
                     Case 2
                         If MosaicPart(Count).Color <> 3 Then
                             solidbrushtemp = solidbrushY
                             sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                            myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                            myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(StartX, StartY), MatrixOrder.Append)
                             e.Graphics.Transform = myMatrix2
                             e.Graphics.FillPie(solidbrushtemp, StartX - 33, StartY - 37, 20, 75, 270, 180)
                             e.Graphics.DrawArc(New System.Drawing.Pen(Color.Black), StartX - 33, StartY - 37, 20, 75, 270, 180)
@@ -1241,7 +1241,7 @@ ExitDo:
 
                         solidbrushtemp = solidbrushG
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix2
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1252,7 +1252,7 @@ ExitDo:
                     Case 4
                         solidbrushtemp = solidbrushB
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix2
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1264,7 +1264,7 @@ ExitDo:
 
                         solidbrushtemp = solidbrushR
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix2
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1276,7 +1276,7 @@ ExitDo:
                     Case 7
                         solidbrushtemp = solidbrushW
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix2.RotateAt(MosaicPart(Count).Angle + 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix2
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1290,13 +1290,13 @@ ExitDo:
                         If 0 = MosaicPart(Count).Color Then solidbrushtemp = solidbrushR
                         If 2 = MosaicPart(Count).Color Then solidbrushtemp = solidbrushB
 
-                        myMatrix3.RotateAt(MosaicPart(Count).Angle + 210, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix3.RotateAt(MosaicPart(Count).Angle + 210, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix3
                         e.Graphics.FillPie(solidbrushtemp, StartX - 38, StartY - 43, 78, 40, 180, 180)
                     Case 2
                         If MosaicPart(Count).Color <> 3 Then
                             solidbrushtemp = solidbrushY
-                            myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                            myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(StartX, StartY), MatrixOrder.Append)
                             e.Graphics.Transform = myMatrix3
                             sFormat.FormatFlags = StringFormatFlags.DirectionVertical
                             e.Graphics.FillPie(solidbrushtemp, StartX - 33, StartY - 38, 20, 75, 270, 180)
@@ -1308,7 +1308,7 @@ ExitDo:
 
                         solidbrushtemp = solidbrushG
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix3
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1320,7 +1320,7 @@ ExitDo:
                     Case 4
                         solidbrushtemp = solidbrushB
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix3
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1332,7 +1332,7 @@ ExitDo:
 
                         solidbrushtemp = solidbrushR
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix3
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1344,7 +1344,7 @@ ExitDo:
                     Case 7
                         solidbrushtemp = solidbrushW
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                        myMatrix3.RotateAt(MosaicPart(Count).Angle - 60, New PointF(StartX, StartY), MatrixOrder.Append)
                         e.Graphics.Transform = myMatrix3
 
                         sFormat.FormatFlags = StringFormatFlags.DirectionVertical
@@ -1358,7 +1358,7 @@ ExitDo:
                 If System.Math.Abs(MosaicPart(Count).Side(0)) = 5 Then
                     solidbrushtemp = solidbrushR
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(StartX, StartY), MatrixOrder.Append)
                     e.Graphics.Transform = mymatrix4
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
                     e.Graphics.FillPie(solidbrushtemp, StartX - 38, StartY + 0, 30, 35, 270, 180)
@@ -1368,7 +1368,7 @@ ExitDo:
                 ElseIf System.Math.Abs(MosaicPart(Count).Side(0)) = 4 Then
                     solidbrushtemp = solidbrushB
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(StartX, StartY), MatrixOrder.Append)
                     e.Graphics.Transform = mymatrix4
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
                     e.Graphics.FillPie(solidbrushtemp, StartX - 38, StartY + 0, 30, 35, 270, 180)
@@ -1378,7 +1378,7 @@ ExitDo:
                 ElseIf System.Math.Abs(MosaicPart(Count).Side(0)) = 7 Then
                     solidbrushtemp = solidbrushW
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
-                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(StartX, StartY), MatrixOrder.Append)
                     e.Graphics.Transform = mymatrix4
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
                     e.Graphics.FillPie(solidbrushtemp, StartX - 38, StartY + 0, 30, 35, 270, 180)
@@ -1386,7 +1386,7 @@ ExitDo:
                     e.Graphics.DrawArc(New System.Drawing.Pen(Color.Black), StartX - 38, StartY + 0, 30, 35, 270, 180)
                 ElseIf (System.Math.Abs(MosaicPart(Count).Side(0)) = 2 Or System.Math.Abs(MosaicPart(Count).Side(0)) = 9) AndAlso MosaicPart(Count).Color <> 3 Then
                     solidbrushtemp = solidbrushY
-                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(CSng(StartX), CSng(StartY)), MatrixOrder.Append)
+                    mymatrix4.RotateAt(MosaicPart(Count).Angle + 180, New PointF(StartX, StartY), MatrixOrder.Append)
                     e.Graphics.Transform = mymatrix4
                     sFormat.FormatFlags = StringFormatFlags.DirectionVertical
                     e.Graphics.FillPie(solidbrushtemp, StartX - 33, StartY - 38, 20, 75, 270, 180)
@@ -1403,12 +1403,12 @@ ExitDo:
                 solidbrushtemp = solidbrushY
                 sFormat.FormatFlags = StringFormatFlags.DirectionRightToLeft
 
-                ptTop = New PointF(CSng(StartX), CSng(StartY - 80))
-                ptTopRigt = New PointF(CSng(StartX + 69.28), CSng(StartY - 40))
-                ptBottomRight = New PointF(CSng(StartX + 69.28), CSng(StartY + 40))
-                Dim ptBottom As New PointF(CSng(StartX), CSng(StartY + 80))
-                ptBottomLeft = New PointF(CSng(StartX - 69.28), CSng(StartY + 40))
-                ptTopLeft = New PointF(CSng(StartX - 69.28), CSng(StartY - 40))
+                ptTop = New PointF(StartX, StartY - 80)
+                ptTopRigt = New PointF(CSng(StartX + 69.28), StartY - 40)
+                ptBottomRight = New PointF(CSng(StartX + 69.28), StartY + 40)
+                Dim ptBottom As New PointF(StartX, StartY + 80)
+                ptBottomLeft = New PointF(CSng(StartX - 69.28), StartY + 40)
+                ptTopLeft = New PointF(CSng(StartX - 69.28), StartY - 40)
 
                 Dim DrawBorder(5) As PointF
                 DrawBorder(0) = ptTop
@@ -1427,12 +1427,12 @@ ExitDo:
                         e.Graphics.FillPie(solidbrushtemp, StartX - 80, StartY - 80, 160, 160, -90 + 60 * (Count2 - 1), 60)
                     End If
                 Next
-                ptRight = New PointF(CSng(StartX + 70), CSng(StartY))
-                ptTopRight = New PointF(CSng(StartX + 35), CSng(StartY - 61))
-                ptTopLeft = New PointF(CSng(StartX - 35), CSng(StartY - 61))
-                ptLeft = New PointF(CSng(StartX - 70), CSng(StartY))
-                Dim ptLeft2 As New PointF(CSng(StartX - 35), CSng(StartY + 61))
-                ptBottomRigt = New PointF(CSng(StartX + 35), CSng(StartY + 61))
+                ptRight = New PointF(StartX + 70, StartY)
+                ptTopRight = New PointF(StartX + 35, StartY - 61)
+                ptTopLeft = New PointF(StartX - 35, StartY - 61)
+                ptLeft = New PointF(StartX - 70, StartY)
+                Dim ptLeft2 As New PointF(StartX - 35, StartY + 61)
+                ptBottomRigt = New PointF(StartX + 35, StartY + 61)
                 Dim DrawBorder2(5) As PointF
                 DrawBorder2(0) = ptRight
                 DrawBorder2(1) = ptTopRight
@@ -1461,107 +1461,107 @@ ExitDo:
             If 3 = MosaicPart(Count).Color Then solidbrushtemp = solidbrushY
             solidbrush = solidbrushtemp
 
-            myMatrix.RotateAt(CSng(MosaicPart(Count).Angle), New PointF(CSng(TempX), CSng(TempY)), MatrixOrder.Append)
+            myMatrix.RotateAt(MosaicPart(Count).Angle, New PointF(TempX, TempY), MatrixOrder.Append)
 
             e.Graphics.Transform = myMatrix
             sFormat.FormatFlags = 0
             If MosaicPart(Count).Name = "Methyl" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 28), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 24), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 24))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 24))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 28, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 24, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY + 8, TempX, TempY + 24)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY - 8, TempX, TempY - 24)
             ElseIf MosaicPart(Count).Name = "Methylene" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 28), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 28), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 24))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 24))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 28, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 28, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY + 8, TempX, TempY + 24)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY - 8, TempX, TempY - 24)
             ElseIf MosaicPart(Count).Name = "Methine" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 28), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 28), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 24))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 28))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 28, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 28, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY + 8, TempX, TempY + 24)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY - 8, TempX, TempY - 28)
             ElseIf MosaicPart(Count).Name = "C4" Then
 
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 35))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 35))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY + 8, TempX, TempY + 35)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY - 8, TempX, TempY - 35)
             ElseIf MosaicPart(Count).Name = "Alcohol" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
             ElseIf MosaicPart(Count).Name = "Chloride" Then
 
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 12), CInt(TempY), CInt(TempX + 35), CInt(TempY))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 12, TempY, TempX + 35, TempY)
             ElseIf MosaicPart(Count).Name = "Bromide" Then
 
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 15), CInt(TempY), CInt(TempX + 35), CInt(TempY))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 15, TempY, TempX + 35, TempY)
             ElseIf MosaicPart(Count).Name = "Iodide" Then
 
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 6), CInt(TempY), CInt(TempX + 35), CInt(TempY))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 6, TempY, TempX + 35, TempY)
             ElseIf MosaicPart(Count).Name = "Amine4" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY + 8), CInt(TempX), CInt(TempY + 35))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX), CInt(TempY - 8), CInt(TempX), CInt(TempY - 35))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY + 8, TempX, TempY + 35)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX, TempY - 8, TempX, TempY - 35)
             ElseIf MosaicPart(Count).Name = "Ketone" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 2), CInt(TempY - 8), CInt(TempX + 2), CInt(TempY - 26))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 2), CInt(TempY - 8), CInt(TempX - 2), CInt(TempY - 26))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 2, TempY - 8, TempX + 2, TempY - 26)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 2, TempY - 8, TempX - 2, TempY - 26)
             ElseIf MosaicPart(Count).Name = "Ether" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 35), CInt(TempY))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 35, TempY)
             ElseIf MosaicPart(Count).Name = "Aldehyde" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 8), CInt(TempY), CInt(TempX - 24), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 2), CInt(TempY - 8), CInt(TempX + 2), CInt(TempY - 26))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 2), CInt(TempY - 8), CInt(TempX - 2), CInt(TempY - 26))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 8, TempY, TempX - 24, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 2, TempY - 8, TempX + 2, TempY - 26)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 2, TempY - 8, TempX - 2, TempY - 26)
             ElseIf MosaicPart(Count).Name = "Nitrile" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 35), CInt(TempY))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 35, TempY)
             ElseIf MosaicPart(Count).Name = "Acid" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 28), CInt(TempY), CInt(TempX + 35), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX - 3), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 20), CInt(TempY), CInt(TempX - 24), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 16), CInt(TempY - 8), CInt(TempX + 16), CInt(TempY - 26))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 20), CInt(TempY - 8), CInt(TempX + 20), CInt(TempY - 26))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 28, TempY, TempX + 35, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX - 3, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 20, TempY, TempX - 24, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 16, TempY - 8, TempX + 16, TempY - 26)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 20, TempY - 8, TempX + 20, TempY - 26)
             ElseIf MosaicPart(Count).Name = "Alkene" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY + 2), CInt(TempX + 20), CInt(TempY + 2))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY - 2), CInt(TempX + 20), CInt(TempY - 2))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY + 2, TempX + 20, TempY + 2)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY - 2, TempX + 20, TempY - 2)
 
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 12, TempY + 20)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 12, TempY - 20)
             ElseIf MosaicPart(Count).Name = "AlkeneH" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY + 2), CInt(TempX + 20), CInt(TempY + 2))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY - 2), CInt(TempX + 20), CInt(TempY - 2))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY + 2, TempX + 20, TempY + 2)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY - 2, TempX + 20, TempY - 2)
                 If MosaicPart(Count).Side(1) = 1 Then
-                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 9), CInt(TempY + 15))
-                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
+                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 9, TempY + 15)
+                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 12, TempY - 20)
                 Else
-                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
-                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 9), CInt(TempY - 15))
+                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 12, TempY + 20)
+                    e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 9, TempY - 15)
 
                 End If
             ElseIf MosaicPart(Count).Name = "AlkeneH2" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY + 2), CInt(TempX + 20), CInt(TempY + 2))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY - 2), CInt(TempX + 20), CInt(TempY - 2))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 9), CInt(TempY + 15))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 9), CInt(TempY - 15))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY + 2, TempX + 20, TempY + 2)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY - 2, TempX + 20, TempY - 2)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 9, TempY + 15)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 9, TempY - 15)
             ElseIf MosaicPart(Count).Name = "NH" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 9), CInt(TempY + 15))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 20, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 9, TempY + 15)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 12, TempY - 20)
             ElseIf MosaicPart(Count).Name = "N" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 20, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 12, TempY + 20)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 12, TempY - 20)
             ElseIf MosaicPart(Count).Name = "NH2" Then
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX + 8), CInt(TempY), CInt(TempX + 20), CInt(TempY))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY + 7), CInt(TempX - 12), CInt(TempY + 20))
-                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), CInt(TempX - 4), CInt(TempY - 7), CInt(TempX - 12), CInt(TempY - 20))
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX + 8, TempY, TempX + 20, TempY)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY + 7, TempX - 12, TempY + 20)
+                e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), TempX - 4, TempY - 7, TempX - 12, TempY - 20)
             End If
             myMatrix.Dispose()
             ' A rotation of 0 leaves an identity transform, so the labels below are placed in
             ' screen coordinates.
-            myMatrix2.RotateAt(0, New PointF(CSng(TempX), CSng(TempY)), MatrixOrder.Append)
+            myMatrix2.RotateAt(0, New PointF(TempX, TempY), MatrixOrder.Append)
             tempsngle = MosaicPart(Count).Angle
             e.Graphics.Transform = myMatrix2
             If MosaicPart(Count).Name = "Methyl" Then
@@ -2497,8 +2497,8 @@ TryAgain:
                 Next
                 If found = False Then
                     NeighborIndex = NeighborIndex + 1
-                    StructureString(NeighborIndex, 0) = CInt(MosaicPart(Part).MatchedPart(Count))
-                    StructureString(NeighborIndex, 1) = CInt(Part)
+                    StructureString(NeighborIndex, 0) = MosaicPart(Part).MatchedPart(Count)
+                    StructureString(NeighborIndex, 1) = Part
                 End If
             End If
         Next
@@ -2520,8 +2520,8 @@ TryAgain:
                     Next
                     If found = False Then
                         NeighborIndex = NeighborIndex + 1
-                        StructureString(NeighborIndex, 0) = CInt(MosaicPart(Part).MatchedPart(Count))
-                        StructureString(NeighborIndex, 1) = CInt(Part)
+                        StructureString(NeighborIndex, 0) = MosaicPart(Part).MatchedPart(Count)
+                        StructureString(NeighborIndex, 1) = Part
                     End If
                 End If
             Next
