@@ -206,7 +206,7 @@ Here:
         StartY = e.Y
         Dim Distance, ClosestDistance As Double
         Dim Count, Count2 As Integer
-        Dim Part1, Part2, Side1 As Short
+        Dim Part1, Side1 As Short
         Dim OtherBonds As Boolean
         ' Picks the part whose center is nearest the click, within 75 pixels. If none is that
         ' close, CurrentPart keeps its last value and nothing is dragged.
@@ -235,7 +235,6 @@ Here:
                     If MosaicPart(CurrentPart).Side(Count) < 0 Then
                         Part1 = MosaicPart(CurrentPart).MatchedPart(Count)
                         Side1 = MosaicPart(CurrentPart).MatchedSide(Count)
-                        Part2 = MosaicPart(Part1).MatchedSide(Side1)
                         MosaicPart(Part1).MatchedPart(Side1) = CShort(999)
                         MosaicPart(Part1).Side(Side1) = Math.Abs(MosaicPart(Part1).Side(Side1))
                         MosaicPart(CurrentPart).MatchedPart(Count) = CShort(999)
@@ -338,7 +337,7 @@ Here:
     Private Sub FindConnections()
         Dim Side1, bondcol, AltBondColor, PartLoop2, Count As Integer
         Dim Count5, tempside, tempbond1, tempbond2, tempangle1 As Integer
-        Dim Fine, TempFit, BetterFit As Boolean
+        Dim TempFit, BetterFit As Boolean
         Dim GrpSide, PartLoop As Integer
         Dim Connection As Boolean
         Dim Count1, Count3, tempside2, matchbond1, matchbond2, tempangle3 As Integer
@@ -350,7 +349,6 @@ Here:
         ' GotClose when some part was within reach but nothing bonded.
         AnyGoodMatch = False
         GotClose = False
-        Fine = False
         ' A release where MouseDown picked up no part bonds nothing and plays no sound.
         If Dragging = False Then Exit Sub
         Dragging = False
@@ -1020,7 +1018,6 @@ ExitDo:
         Dim solidbrushB As System.Drawing.SolidBrush
         Dim solidbrushY As System.Drawing.SolidBrush
         Dim solidbrushW As System.Drawing.SolidBrush
-        Dim solidbrushO As System.Drawing.SolidBrush
         Dim solidbrushT As System.Drawing.SolidBrush
         Dim solidbrushR As System.Drawing.SolidBrush
         label1 = New Font("Arial", 10)
@@ -1030,18 +1027,11 @@ ExitDo:
         solidbrushY = New System.Drawing.SolidBrush(Color.Yellow)
         solidbrushW = New System.Drawing.SolidBrush(Color.White)
         solidbrushT = New System.Drawing.SolidBrush(Color.Orange)
-        solidbrushO = New System.Drawing.SolidBrush(Color.Blue)
         solidbrush = New System.Drawing.SolidBrush(Color.Black)
         solidbrushn = New System.Drawing.SolidBrush(Color.Black)
         label2 = New Font("Arial", 8)
         Dim sFormat As New StringFormat()
         Dim Count, Count2 As Integer
-        Dim ordermatrix As MatrixOrder = New MatrixOrder()
-        Dim ordermatrix1 As MatrixOrder = New MatrixOrder()
-        Dim ordermatrix2 As MatrixOrder = New MatrixOrder()
-        Dim ordermatrix3 As MatrixOrder = New MatrixOrder()
-        Dim ordermatrix4 As MatrixOrder = New MatrixOrder()
-        Dim ordermatrix5 As MatrixOrder = New MatrixOrder()
         Dim tempsngle As Double
         Dim font3 As Font
         Dim myMatrix, myMatrix2, myMatrix3, mymatrix4 As Matrix
@@ -1214,10 +1204,6 @@ ExitDo:
                 pPoints4 = DrawBorder4
 
                 e.Graphics.FillPolygon(solidbrushtemp, pPoints4)
-
-                Dim TempX5, TempY5 As Integer
-                TempX5 = CInt(MosaicPart(Count).Center(1))
-                TempY5 = CInt(MosaicPart(Count).Center(2))
 
                 sFormat.FormatFlags = 0
                 Select Case System.Math.Abs(MosaicPart(Count).Side(1))
@@ -2190,7 +2176,7 @@ TryAgain:
     ''' </summary>
     Public Function FindMax(ByVal Part1 As Integer, ByVal PrevPart1 As Integer, ByVal Priority As Integer) As Integer
 
-        Dim SidesArray(8, 1), SidesArrayPart(8), TempMaxPart As Integer, LowMax As Integer
+        Dim SidesArrayPart(8), TempMaxPart As Integer, LowMax As Integer
         Dim MaxPiece As Integer, MaxVar(8), SizeMax As Double, Count As Integer
         For Count = 0 To 8
             SidesArrayPart(Count) = -1
@@ -2286,7 +2272,7 @@ TryAgain:
     ''' into those two neighbours. When Part2 has nothing at a rank, Part1 wins.
     ''' </summary>
     Public Function ReturnMaxPiece(ByVal Part1 As Integer, ByVal PrevPart1 As Integer, ByVal Part2 As Integer, ByVal PrevPart2 As Integer, ByVal Priority As Integer, ByVal ReturnPiece As Boolean) As Integer
-        Dim SidesArray(8, 1), TempMaxPart As Integer, LowMax As Integer
+        Dim TempMaxPart As Integer, LowMax As Integer
         Dim MaxPiece As Double
         Dim SizeMax1 As Double, Count As Integer
         Dim MaxVar1(8), MaxVar2(8), MaxVar(8), MaxVar3(8) As Double

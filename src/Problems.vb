@@ -71,7 +71,6 @@ Public Class Problems
     Private Moving As Boolean
     Private Zoomed As Boolean
     Private Form1Height As Int32
-    Private ProbDraw As Rectangle
     Dim SolvedProblems(100, 5) As Boolean
 
     Private Sub A_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles A.Click
@@ -673,7 +672,7 @@ Public Class Problems
     ''' Rank 0 to 2.
     ''' </summary>
     Public Function FindMax(ByVal Part1 As Int32, ByVal PrevPart1 As Int32, ByVal Priority As Int32) As Int32
-        Dim ValueAndPart(8, 1) As Int32, Hold(8) As Int32, MatchValue As Int32, Max As Double, HoldMax2(8) As Double, Polygon, i, place As Int32
+        Dim Hold(8) As Int32, MatchValue As Int32, Max As Double, HoldMax2(8) As Double, Polygon, i, place As Int32
         'Function to find the largest neighbor of Part. Arguments are 1) Part1: current part, 2) PrevPart1: the previous part, and 3) Priority for the
         'maximum: Priority=1 find the biggest neighbor, Priority=2 find the second biggest neighbor, Priority=3 find the third biggest neighbor.
         'Returns -99 if no 1st, 2nd or 3rd priority maximum can be found. Returns Part2 if can find the 1st, 2nd max, or 3rd max.
@@ -765,7 +764,7 @@ Public Class Problems
         'Priority indicates which of the largest neighors is to be compared. ReturnPiece is a flag used to decide what is returned by the routine.
         'ReturnPiece true - returns either Part1 or Part2 depending on which part has the larger Priority'th neighbor
         'ReturnPiece false - returns the Priority'th neighbor of the part larger than the other (i.e. the larger neighbor of the other piece)
-        Dim ValueAndPart1(8, 1) As Int32, MatchValue As Int32, Max, HoldMax As Double, HoldMax2(8) As Double, HoldMax3(8) As Double, HoldMax4(8) As Double, HoldMax5(8) As Double, Polygon, k, i As Int32
+        Dim MatchValue As Int32, Max, HoldMax As Double, HoldMax2(8) As Double, HoldMax3(8) As Double, HoldMax4(8) As Double, HoldMax5(8) As Double, Polygon, k, i As Int32
         ' Same ranking as FindMax, done for Part1 into HoldMax2 (values) and HoldMax3 (part
         ' indices held as Double), and for Part2 into HoldMax4 and HoldMax5.
         For Polygon = 0 To MosaicPart(Part1).NumSides

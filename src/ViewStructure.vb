@@ -45,28 +45,14 @@ Public Class ViewStructure
         Dim rOpts As New System.Drawing.StringFormat
         Dim VecAng As Double
         Dim BoldFont As System.Drawing.Font
-        Dim LightFont, LightFont2 As System.Drawing.Font
-        Dim ThickBl As System.Drawing.Pen
-        Dim NetBrush, BlnetBrush, MidBlnetBrush, MdBl2Brush, MdBl3Brush, OHbrush, Ringbrush As System.Drawing.SolidBrush
-        Dim Blackbrush, Greenbrush As System.Drawing.SolidBrush
+        Dim OHbrush As System.Drawing.SolidBrush
         Dim i As Integer
         Dim maxX, MaxY As Integer
         Dim MatX, MatY As Integer
         Dim FormWidth, FormHeight, TextX, TextY As Integer
-        LightFont = New System.Drawing.Font("Arial", 12)
         BoldFont = New System.Drawing.Font("Arial", 12, FontStyle.Bold)
-        LightFont2 = New System.Drawing.Font("Arial", 10)
 
-        'Initialize the brushes and pens...
-        NetBrush = New SolidBrush(System.Drawing.Color.MediumSpringGreen)
-        Greenbrush = New SolidBrush(System.Drawing.Color.Black)
-        BlnetBrush = New SolidBrush(System.Drawing.Color.LightSkyBlue)
-        MidBlnetBrush = New SolidBrush(System.Drawing.Color.Salmon)
-        MdBl3Brush = New SolidBrush(System.Drawing.Color.Yellow)
-        MdBl2Brush = New SolidBrush(System.Drawing.Color.Orange)
-        Ringbrush = New SolidBrush(System.Drawing.Color.Blue)
-        ThickBl = New System.Drawing.Pen(System.Drawing.Color.Black, 3)
-        Blackbrush = New SolidBrush(System.Drawing.Color.Black)
+        'Initialize the brush for the atom labels...
         OHbrush = New SolidBrush(System.Drawing.Color.Black)
 
         MatX = 0
@@ -119,7 +105,6 @@ Public Class ViewStructure
             Dim translateMatrix As New Drawing2D.Matrix
             Dim rotateMatrix As New Drawing2D.Matrix
             Dim transformMatrix As New Drawing2D.Matrix
-            Dim transformMatrix2 As New Drawing2D.Matrix
             ' MatX and MatY are the part's center in window pixels. TextX and TextY are 8 pixels
             ' up and left of it, so a 12-point label drawn from its top-left corner sits roughly
             ' centered.
@@ -127,21 +112,6 @@ Public Class ViewStructure
             MatY = MosaicPart(i).Center(2) / 2 - MaxY
             TextX = MosaicPart(i).Center(1) / 2 - 8 - maxX
             TextY = MosaicPart(i).Center(2) / 2 - 8 - MaxY
-            Ringbrush = MdBl2Brush
-
-            If 0 = MosaicPart(i).Color Then
-                Ringbrush = MidBlnetBrush
-            End If
-            If 1 = MosaicPart(i).Color Then
-                Ringbrush = NetBrush
-            End If
-            If 2 = MosaicPart(i).Color Then
-                Ringbrush = BlnetBrush
-            End If
-            If 3 = MosaicPart(i).Color Then
-                Ringbrush = MdBl3Brush
-            End If
-            Blackbrush = Ringbrush
 
             ' The bonds below are drawn in the fragment's own frame, with its main bond pointing
             ' along +X. This matrix turns them by Angle degrees about the part's center.
