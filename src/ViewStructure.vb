@@ -47,7 +47,7 @@ Public Class ViewStructure
         Dim BoldFont As System.Drawing.Font
         Dim OHbrush As System.Drawing.SolidBrush
         Dim i As Integer
-        Dim maxX, MaxY As Integer
+        Dim MinX, MinY As Integer
         Dim MatX, MatY As Integer
         Dim FormWidth, FormHeight, TextX, TextY As Integer
         BoldFont = New System.Drawing.Font("Arial", 12, FontStyle.Bold)
@@ -58,15 +58,15 @@ Public Class ViewStructure
         MatX = 0
         MatY = 0
         'Determine the extents of the molecule
-        maxX = 9999
-        MaxY = 9999
+        MinX = 9999
+        MinY = 9999
         ' The range is inclusive, so MosaicPart must have an element at index NumParts.
         For i = 0 To NumParts
-            If MosaicPart(i).Center(1) < maxX And MosaicPart(i).Center(1) > 0 Then
-                maxX = MosaicPart(i).Center(1)
+            If MosaicPart(i).Center(1) < MinX And MosaicPart(i).Center(1) > 0 Then
+                MinX = MosaicPart(i).Center(1)
             End If
-            If MosaicPart(i).Center(2) < MaxY And MosaicPart(i).Center(2) > 0 Then
-                MaxY = MosaicPart(i).Center(2)
+            If MosaicPart(i).Center(2) < MinY And MosaicPart(i).Center(2) > 0 Then
+                MinY = MosaicPart(i).Center(2)
             End If
             If MosaicPart(i).Center(1) > MatX Then
                 MatX = MosaicPart(i).Center(1)
@@ -78,13 +78,13 @@ Public Class ViewStructure
         ' The structure is drawn at half scale, so the window spans half the range of centers plus
         ' 150 pixels of margin. Example: X centers from 100 to 500 give (500 - 100) / 2 + 150 =
         ' 350.
-        FormWidth = (MatX - maxX) / 2 + 150
-        FormHeight = (MatY - MaxY) / 2 + 150
-        ' From here on maxX and MaxY are offsets, not extents. Subtracting them puts the leftmost
+        FormWidth = (MatX - MinX) / 2 + 150
+        FormHeight = (MatY - MinY) / 2 + 150
+        ' From here on MinX and MinY are offsets, not extents. Subtracting them puts the leftmost
         ' center 50 pixels in and the topmost 70 pixels down. Example: a smallest Y of 200 gives
-        ' MaxY = 200 / 2 - 70 = 30, and that part is drawn at 100 - 30 = 70.
-        maxX = maxX / 2 - 50
-        MaxY = MaxY / 2 - 70
+        ' MinY = 200 / 2 - 70 = 30, and that part is drawn at 100 - 30 = 70.
+        MinX = MinX / 2 - 50
+        MinY = MinY / 2 - 70
         ' These floors keep a one-part or empty molecule from shrinking the window below 250 by
         ' 125.
         If FormWidth < 250 Then
@@ -108,10 +108,10 @@ Public Class ViewStructure
             ' MatX and MatY are the part's center in window pixels. TextX and TextY are 8 pixels
             ' up and left of it, so a 12-point label drawn from its top-left corner sits roughly
             ' centered.
-            MatX = MosaicPart(i).Center(1) / 2 - maxX
-            MatY = MosaicPart(i).Center(2) / 2 - MaxY
-            TextX = MosaicPart(i).Center(1) / 2 - 8 - maxX
-            TextY = MosaicPart(i).Center(2) / 2 - 8 - MaxY
+            MatX = MosaicPart(i).Center(1) / 2 - MinX
+            MatY = MosaicPart(i).Center(2) / 2 - MinY
+            TextX = MosaicPart(i).Center(1) / 2 - 8 - MinX
+            TextY = MosaicPart(i).Center(2) / 2 - 8 - MinY
 
             ' The bonds below are drawn in the fragment's own frame, with its main bond pointing
             ' along +X. This matrix turns them by Angle degrees about the part's center.
