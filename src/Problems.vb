@@ -584,7 +584,7 @@ Public Class Problems
 
 
 
-    Private Sub Form1_Mousemove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub Problems_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         X = e.X
         Y = e.Y
         ' Repaints on every move so the selection rectangle follows the cursor while Moving is
@@ -592,7 +592,7 @@ Public Class Problems
         Invalidate()
     End Sub
 
-    Private Sub form1_mouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
+    Private Sub Problems_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         XUp = e.X : YUp = e.Y
         Moving = False
         ' Zoomed is set on every release; Paint still draws nothing for a tiny selection.
@@ -600,12 +600,12 @@ Public Class Problems
         Me.Refresh()
     End Sub
 
-    Private Sub form1_mousedown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+    Private Sub Problems_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         XDown = e.X : YDown = e.Y
         Moving = True
     End Sub
 
-    Private Sub Form1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+    Private Sub Problems_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim WidthForm, HeightForm, WidthSpec, HeightSpec As Int32
         Dim RatioW, RatioH, Temp, ZoomWidth, ZoomHeight As Double, PixelY, PixelX, GrabX, GrabY, Hold As Int32
 
