@@ -337,13 +337,13 @@ Here:
     Private Sub FindConnections()
         Dim Side1, bondcol, AltBondColor, PartLoop2, Count As Integer
         Dim Count5, tempside, tempbond1, tempbond2, tempangle1 As Integer
-        Dim TempFit, BetterFit As Boolean
+        Dim FirstBond, BetterFit As Boolean
         Dim GrpSide, PartLoop As Integer
         Dim Connection As Boolean
         Dim Count1, Count3, tempside2, matchbond1, matchbond2, tempangle3 As Integer
         Dim GoodSideMatch As Boolean
         Dim tempangle2, CurSide, temppart, PartSide As Integer
-        Dim tempOKay As Boolean
+        Dim SkipPart As Boolean
         Dim change, TempSide1 As Integer
         ' These two flags pick the sound in MouseUp: AnyGoodMatch when a bond was made,
         ' GotClose when some part was within reach but nothing bonded.
@@ -364,18 +364,18 @@ Here:
             End If
         Next
         PartLoop = 0
-        ' TempFit stays True until the first bond of this drop. That first bond moves the
+        ' FirstBond stays True until the first bond of this drop. That first bond moves the
         ' dropped part onto its partner; later bonds move the partner onto the dropped part
         ' instead. The 5 degree alignment test in the second and third searches also applies
-        ' only once TempFit is False.
-        TempFit = True
+        ' only once FirstBond is False.
+        FirstBond = True
         Do
             ' The dropped part and every part dragged along with it (listed in MoveSeveral by
             ' RememberNeighbors) are skipped, because their bonds already hold.
-            tempOKay = False
-            If PartLoop = CurrentPart Then tempOKay = True
+            SkipPart = False
+            If PartLoop = CurrentPart Then SkipPart = True
             For Count1 = 1 To MoveSeveral(0, 0)
-                If MoveSeveral(Count1, 0) = PartLoop Then tempOKay = True
+                If MoveSeveral(Count1, 0) = PartLoop Then SkipPart = True
             Next
             GoodSideMatch = False
             ' Each colour asks for the side code that Form1_Paint draws in the same colour:
@@ -386,7 +386,7 @@ Here:
             If MosaicPart(CurrentPart).Color = 1 Then bondcol = 3
             If MosaicPart(CurrentPart).Color = 2 Then bondcol = 4
             If MosaicPart(CurrentPart).Color = 3 Then bondcol = 2
-            If tempOKay = False Then
+            If SkipPart = False Then
                 Connection = False
                 ' Reach depends on tile size. Two parts that are not Shape 3 bond within 85
                 ' pixels, two Shape 3 hexagons (drawn with radius 80) within 160, and a
@@ -552,7 +552,7 @@ Here:
                                     ' Once the first bond of this drop has placed the parts, a
                                     ' further bond is accepted only if the two sides already
                                     ' face each other within 5 degrees.
-                                    If GoodSideMatch = True And MosaicPart(CurrentPart).Bonded = True And MosaicPart(PartLoop2).Bonded = True And TempFit = False Then
+                                    If GoodSideMatch = True And MosaicPart(CurrentPart).Bonded = True And MosaicPart(PartLoop2).Bonded = True And FirstBond = False Then
                                         tempangle1 = Me.NormalizeAngle(MosaicPart(CurrentPart).Angle - (Count3) * (360 / MosaicPart(CurrentPart).NumSides))
                                         tempangle2 = Me.NormalizeAngle(MosaicPart(PartLoop).Angle - (PartSide) * (360 / MosaicPart(PartLoop).NumSides))
                                         tempangle3 = Me.NormalizeAngle(tempangle1 - tempangle2 - 180)
@@ -641,7 +641,7 @@ Here:
                                             ' if current piece and current match to piece are not rings then
                                             GoodSideMatch = True
                                         End If
-                                        If GoodSideMatch = True And MosaicPart(CurrentPart).Bonded = True And MosaicPart(PartLoop2).Bonded = True And TempFit = False Then
+                                        If GoodSideMatch = True And MosaicPart(CurrentPart).Bonded = True And MosaicPart(PartLoop2).Bonded = True And FirstBond = False Then
                                             PartLoop2 = PartLoop
                                             Count = Count3
                                             Side1 = Count1
@@ -885,9 +885,9 @@ ExitDo:
                 ' The first bond of the drop moves the dropped part; later bonds leave it in
                 ' place and move the partner to it. The side indices used here are the ones
                 ' left after the swaps above.
-                If TempFit Then PositionPart(CurrentPart, Side1, PartLoop2, Count)
-                If TempFit = False Then PositionPart(PartLoop2, Count, CurrentPart, Side1)
-                TempFit = False
+                If FirstBond Then PositionPart(CurrentPart, Side1, PartLoop2, Count)
+                If FirstBond = False Then PositionPart(PartLoop2, Count, CurrentPart, Side1)
+                FirstBond = False
 
 
             End If
