@@ -282,7 +282,7 @@ Public Class Problems
     End Sub
 
     Private Sub CheckIt_Click(ByVal sender As System.Object, ByVal f As System.EventArgs) Handles CheckIt.Click
-        Dim Strng As String, part1, FinalPart1, FinalPart2, Piece, j As Int32
+        Dim Strng As String, part1, FinalPart1, MinValue, Piece, j As Int32
         ' Column 0 is cleared so entries from an earlier check cannot extend the new string.
         For Piece = 0 To 100
             StructureString(Piece, 0) = 0
@@ -292,17 +292,17 @@ Public Class Problems
         For Piece = 0 To NumParts
             If MosaicPart(Piece).Value < 0 And MosaicPart(Piece).Center(1) > 0 Then
                 FinalPart1 = Piece
-                FinalPart2 = MosaicPart(Piece).Value
+                MinValue = MosaicPart(Piece).Value
                 Exit For
             End If
         Next Piece
         For Piece = FinalPart1 + 1 To NumParts
-            If MosaicPart(Piece).Value < FinalPart2 And MosaicPart(Piece).Center(1) > 0 Then
+            If MosaicPart(Piece).Value < MinValue And MosaicPart(Piece).Center(1) > 0 Then
                 FinalPart1 = Piece
-                FinalPart2 = MosaicPart(Piece).Value
-            ElseIf MosaicPart(Piece).Value = FinalPart2 And MosaicPart(Piece).Center(1) > 0 Then
+                MinValue = MosaicPart(Piece).Value
+            ElseIf MosaicPart(Piece).Value = MinValue And MosaicPart(Piece).Center(1) > 0 Then
                 FinalPart1 = ReturnMaxPiece(FinalPart1, -1, Piece, -1, 0, True)
-                FinalPart2 = MosaicPart(FinalPart1).Value
+                MinValue = MosaicPart(FinalPart1).Value
             End If
         Next Piece
         part1 = FinalPart1
