@@ -102,7 +102,7 @@ Public Class Form1
 
             Loop While Count < 100
         Catch
-            NumGoodSounds = CInt(Count - 2)
+            NumGoodSounds = Count - 2
         End Try
         Count = 0
         NumToPick = NumGoodSounds
@@ -140,7 +140,7 @@ Here:
             Loop While Count < 100
 
         Catch
-            NumBadSounds = CInt(Count - 2)
+            NumBadSounds = Count - 2
         End Try
 
         Count = 0
