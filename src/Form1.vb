@@ -1383,8 +1383,8 @@ ExitDo:
             End If
             mymatrix4.Dispose()
             ' Shape 3 is the hexagon, circumradius 80 and apothem 69.28. Here the sides are
-            ' numbered 1 to 6, and a code 1 side draws a 60 degree wedge starting at -90 + 60
-            ' * (k - 1).
+            ' numbered 1 to 6, and a code 1 side draws a 60 degree wedge starting at -90 - 60
+            ' * (k - 1), centred on -60 * k, where PositionPart puts side k.
             If MosaicPart(Count).Shape = 3 Then
                 solidbrushtemp = solidbrushY
                 sFormat.FormatFlags = StringFormatFlags.DirectionRightToLeft
@@ -1410,7 +1410,7 @@ ExitDo:
                 For Count2 = 1 To 6
                     If System.Math.Abs(MosaicPart(Count).Side(Count2)) = 1 Then
 
-                        e.Graphics.FillPie(solidbrushtemp, StartX - 80, StartY - 80, 160, 160, -90 + 60 * (Count2 - 1), 60)
+                        e.Graphics.FillPie(solidbrushtemp, StartX - 80, StartY - 80, 160, 160, -90 - 60 * (Count2 - 1), 60)
                     End If
                 Next
                 ptRight = New PointF(StartX + 70, StartY)
