@@ -311,7 +311,7 @@ Public Class ViewStructure
             ' Shape 3 marks a ring part. It gets its own rotation, is drawn after the labels, and
             ' the hexagon carries no atom labels.
             If MosaicPart(i).Shape = 3 Then
-                transformMatrix.RotateAt(MosaicPart(i).Angle, New PointF(MatX, MatY), Drawing2D.MatrixOrder.Append)
+                transformMatrix.RotateAt(MosaicPart(i).Angle - 60, New PointF(MatX, MatY), Drawing2D.MatrixOrder.Append)
                 f.Graphics.Transform = transformMatrix
                 ' This is a hexagon of radius 25 with a flat top and bottom. The slanted vertices
                 ' at ±12.5, ±22 round 25 × sin 60° = 21.7 up to 22. The 30-pixel circle drawn next
@@ -320,7 +320,8 @@ Public Class ViewStructure
                 f.Graphics.DrawPolygon(New Pen(Color.Black), MyVertices)
                 f.Graphics.DrawEllipse(New Pen(Color.Black), MatX - 15, MatY - 15, 30, 30)
                 ' Every ring carries this bond from its right-hand vertex, running 25 to 35 pixels
-                ' out. The branches below add a second bond.
+                ' out; the turn by Angle - 60 points it where side 1 bonds. The branches below add
+                ' a second bond.
                 f.Graphics.DrawLine(New Pen(System.Drawing.Color.Black), MatX + 25, MatY, MatX + 25 + 10, MatY)
                 ' Phenyl needs nothing more. Ortho adds a bond at the vertex next to the
                 ' attachment, Meta at the one after that, and Para at the vertex opposite.
