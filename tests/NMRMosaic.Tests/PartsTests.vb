@@ -198,6 +198,31 @@ Public Class PartsTests
         Assert.Equal({"Methyl", "-1"}, {MosaicPart(1).Name, CStr(MosaicPart(1).Value)})
     End Sub
 
+    ''' <summary>True when a pixel within one of (X, Y) is black, as the structure's bonds are.</summary>
+    Private Shared Function DarkNear(ByVal Picture As Bitmap, ByVal X As Double, ByVal Y As Double) As Boolean
+        Return Enumerable.Range(-1, 3).Any(Function(i) Enumerable.Range(-1, 3).Any(Function(j) Picture.GetPixel(CInt(X) + i, CInt(Y) + j).GetBrightness() < 0.3))
+    End Function
+
+    <Fact>
+    Public Sub OrthoRingShowsItsBondsOnSidesOneAndTwo()
+        StartCanvas()
+        AddGroup("Ortho")
+        Run(Sub()
+                ' On the canvas side 2 (at -120 degrees) is flat, and side 6 (at 0) is a round
+                ' hydrogen side reaching past the hexagon's 69-pixel apothem.
+                Dim Canvas As New Bitmap(Form1.DefInstance.Width, Form1.DefInstance.Height)
+                Form1.DefInstance.DrawToBitmap(Canvas, New Rectangle(Point.Empty, Canvas.Size))
+                Dim X = MosaicPart(0).Center(1), Y = MosaicPart(0).Center(2)
+                Assert.Equal({True, False}, {Canvas.GetPixel(X + 75, Y).ToArgb() = Color.Yellow.ToArgb(), Canvas.GetPixel(X - 37, Y - 65).ToArgb() = Color.Yellow.ToArgb()})
+                ' View Structure draws a lone part centered at (50, 70), its bonds 25 to 35 pixels
+                ' out: here at -60 and -120 degrees, none at 0.
+                Form1.DefInstance.View_Structure.PerformClick()
+                Dim Drawn As New Bitmap(ViewStructure.DefInstance.Width, ViewStructure.DefInstance.Height)
+                ViewStructure.DefInstance.DrawToBitmap(Drawn, New Rectangle(Point.Empty, Drawn.Size))
+                Assert.Equal({True, True, False}, {DarkNear(Drawn, 65, 44), DarkNear(Drawn, 35, 44), DarkNear(Drawn, 80, 70)})
+            End Sub)
+    End Sub
+
     <Fact>
     Public Sub ViewStructureDrawsTheParts()
         StartCanvas()
